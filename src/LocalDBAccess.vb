@@ -3,6 +3,11 @@ Imports System.Xml
 Module LocalDBAccess
 
     ''' <summary>
+    ''' Folder of the program's data files, such as lan.xml: the program's own folder.
+    ''' </summary>
+    Public DataPath As String = Application.StartupPath
+
+    ''' <summary>
     ''' Returns the inner text of the first grandchild under /dhcpobj in lan.xml. Returns Nothing on
     ''' any failure, including a missing file or node.
     ''' </summary>

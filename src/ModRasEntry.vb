@@ -13,7 +13,7 @@ Friend Module ModRasEntry
     Public Const RAS_MaxEntryName As Integer = 257
     Public Const MAX_PATH As Integer = 260
 
-    Public Declare Auto Function RasEnumEntries Lib "rasapi32.dll" (ByVal Reserved As String, ByVal Phonebook As String, _
+    Public Declare Auto Function RasEnumEntries Lib "rasapi32.dll" (<MarshalAs(UnmanagedType.LPTStr)> ByVal Reserved As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal Phonebook As String, _
        <[In](), Out()> ByVal RasEntryNames() As RASENTRYNAME, ByRef CountOfBytes As Integer, _
        ByRef CountOfEntries As Integer) As Integer
     Public Declare Function RasHangUp Lib "RasApi32.DLL" Alias "RasHangUpA" (ByVal hRasConn As Integer) As Integer

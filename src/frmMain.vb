@@ -72,13 +72,13 @@ Public Class frmMain
       reg = Registry.LocalMachine.OpenSubKey("SOFTWARE\ZalnoRel\", True)
       If reg Is Nothing Then
         reg = Registry.LocalMachine.OpenSubKey("SOFTWARE\", True)
-        reg.CreateSubKey("ZalnoRel")
+        reg.CreateSubKey("ZalnoRel").Close()
       End If
       reg.Close()
       reg = Registry.LocalMachine.OpenSubKey("SOFTWARE\ZalnoRel\MiviVio\", True)
       If reg Is Nothing Then
         reg = Registry.LocalMachine.OpenSubKey("SOFTWARE\ZalnoRel\", True)
-        reg.CreateSubKey("MiviVio")
+        reg.CreateSubKey("MiviVio").Close()
       End If
       reg.Close()
       reg = Registry.LocalMachine.OpenSubKey("SOFTWARE\ZalnoRel\MiviVio\", True)

@@ -1,12 +1,8 @@
+Option Strict Off
 Option Explicit On
 Imports System.Runtime.InteropServices
 Partial Public Module modCapture
 
-  ''' <summary>
-  ''' Creates the Video for Windows capture window. A VB Declare with no charset marshals strings as
-  ''' ANSI, which matches the "A" entry point.
-  ''' </summary>
-  Declare Function capCreateCaptureWindowA Lib "avicap32.dll" (ByVal lpszWindowName As String, ByVal dwStyle As Int32, ByVal X As Integer, ByVal Y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hWnd As IntPtr, ByVal nID As Integer) As IntPtr
   ''' <summary>
   ''' This overload sends an integer lParam. It is used for the capture messages that take a flag or
   ''' a driver index.
@@ -57,35 +53,12 @@ Partial Public Module modCapture
   ''' which widens to Integer; for example WM_CAP_DRIVER_CONNECT = 1024 + 10 = 1034.
   ''' </summary>
   Public Const WM_CAP As Integer = &H400S
-  Public Const WM_CAP_DRIVER_CONNECT As Integer = WM_CAP + 10
-  Public Const WM_CAP_DRIVER_DISCONNECT As Integer = WM_CAP + 11
   Public Const WM_CAP_CONNECT As Integer = WM_CAP + 22
   Public Const WM_CAP_DISCONNECT As Integer = WM_CAP + 23
-  Public Const WM_CAP_SET_VIDEOFORMAT As Integer = WM_CAP + 45
-  Public Const WM_CAP_GET_VIDEOFORMAT As Integer = WM_CAP + 44
-  Public Const WM_CAP_DLG_VIDEOFORMAT As Integer = WM_CAP + 41
-  Public Const WM_CAP_DLG_VIDEOSOURCE As Integer = WM_CAP + 42
-  Public Const WM_CAP_DLG_VIDEODISPLAY As Integer = WM_CAP + 43
-  Public Const WM_CAP_GET_CAPSTREAMPTR As Integer = WM_CAP + 1
-  Public Const WM_CAP_SET_CALLBACK_ERROR As Integer = WM_CAP + 2S
-  Public Const WM_CAP_SET_CALLBACK_STATUS As Integer = WM_CAP + 3S
-  Public Const WM_CAP_SET_CALLBACK_YIELD As Integer = WM_CAP + 4S
-  Public Const WM_CAP_SET_CALLBACK_FRAME As Integer = WM_CAP + 5S
-  Public Const WM_CAP_SET_CALLBACK_VIDEOSTREAM As Integer = WM_CAP + 6S
-  Public Const WM_CAP_SET_CALLBACK_WAVESTREAM As Integer = WM_CAP + 7S
-  Public Const WM_CAP_SET_CALLBACK_CAPCONTROL As Integer = WM_CAP + 85S
-  Public Const WM_CAP_SET_PREVIEW As Integer = WM_CAP + 50
-  Public Const WM_CAP_SET_PREVIEWRATE As Integer = WM_CAP + 52
-  Public Const WM_CAP_GRAB_FRAME As Integer = WM_CAP + 60
-  Public Const WM_CAP_GRAB_FRAME_NOSTOP As Integer = WM_CAP + 61
-  Public Const WM_CAP_SEQUENCE As Integer = WM_CAP + 62
-  Public Const WM_CAP_SEQUENCE_NOFILE As Integer = WM_CAP + 63
-  Public Const WM_CAP_SET_SCALE As Integer = WM_CAP + 53
   Public Const WM_CAP_FILE_SET_CAPTURE_FILEA As Integer = WM_CAP + 20
   Public Const WM_CAP_FILE_SAVEDIBA As Integer = WM_CAP + 25
   Public Const WM_CAP_FILE_OPENA As Integer = WM_CAP + 39
   Public Const WM_CAP_FILE_CLOSEA As Integer = WM_CAP + 40
-  Public Const WM_CAP_STOP As Integer = WM_CAP + 68
 #End Region
 #Region "Constants"
   ''' <summary>
@@ -106,23 +79,6 @@ Partial Public Module modCapture
 
 #Region "structures"
 
-  ''' <summary>
-  ''' Passed ByRef to native calls, so field order and field sizes fix the marshalled layout.
-  ''' frmMain reads only the fHasDlg* flags, where nonzero means the driver offers that dialog.
-  ''' </summary>
-  <Serializable()> Public Structure CAPDRIVERCAPS
-    Dim uiImageWidth As Integer         'Maximum capture width supported by the capture hardware.
-    Dim uiImageHeight As Integer        'Maximum capture height supported by the capture hardware.
-    Dim fHasOverlay As Integer          'Does the capture hardware support overlay.
-    Dim fHasDlgVideoSource As Integer   'Does the capture driver support a dialog for selecting the video source.
-    Dim fHasDlgVideoFormat As Integer   'Does the capture driver support a dialog for choosing the format of captured video.
-    Dim fHasDlgVideoDisplay As Integer  'Does the capture driver support a dialog for selecting the video destination rectangle.
-    Dim fCaptureInitialized As Integer  'This value is not currently used.
-    Dim fDriverSuppliesPalettes As Integer  'Does the capture driver supply palettes for video formats.
-    Dim hVideoIn As IntPtr                     'Currently not used. Reserved for future use. Set to zero. 
-    Dim hVideoExtIn As IntPtr
-    Dim hVideoExtOut As IntPtr                 'Currently not used. Reserved for future use. Set to zero.
-  End Structure
 
 
   <Serializable()> Public Structure CAPTUREPARMS
@@ -174,31 +130,6 @@ Partial Public Module modCapture
   End Structure
 
 
-  ''' <summary>
-  ''' Filled by capGetStatus. frmMain sizes the preview form from uiImageWidth and uiImageHeight,
-  ''' and treats a zero in either as "no camera".
-  ''' </summary>
-  <Serializable()> Public Structure CAPSTATUS
-    Dim uiImageWidth As Integer                 'Actual width of the image frame being captured.
-    Dim uiImageHeight As Integer                'Actual height of the image frame being captured.
-    Dim fLiveWindow As Integer                  'TRUE if live mode is currently enabled.
-    Dim fOverlayWindow As Integer               'TRUE if overlay mode is currently enabled, indicating that the frame buffer is being captured.
-    Dim fScale As Integer                       'TRUE if the window is scaled to the client area.
-    Dim ptScroll As AVISystem.POINT             'The X- and Y-offset of where the live video will be displayed. Can be changed by clicking on it with the 
-    ' mouse button.
-    Dim fUsingDefaultPalette As Integer         'Currently not used.
-    Dim fAudioHardware As Integer               'TRUE if audio hardware is available for recording sound.
-    Dim fCapFileExists As Integer               'TRUE if the capture file exists.
-    Dim dwCurrentVideoFrame As Integer          'Number of video frames captured.
-    Dim dwCurrentVideoFramesDropped As Integer  'Number of video frames dropped during capture.
-    Dim dwCurrentWaveSamples As Integer         'Number of audio samples captured.
-    Dim dwCurrentTimeElapsedMS As Integer       'Number of milliseconds of media captured.
-    Dim hPalCurrent As IntPtr                  'Reserved. Do not use.
-    Dim fCapturingNow As Integer                'TRUE if a capture is in progress.
-    Dim dwReturn As Integer                     'Return value of the last error-handling callback.
-    Dim wNumVideoAllocated As Integer           'Number of video buffers allocated.
-    Dim wNumAudioAllocated As Integer           'Number of audio buffers allocated.
-  End Structure
 
 
   <Serializable()> Public Structure CAPINFOCHUNK
@@ -323,53 +254,8 @@ Partial Public Module modCapture
 
   Declare Function SetWindowPos Lib "user32" (ByVal hndw As IntPtr, ByVal hndl As IntPtr, ByVal X As Integer, ByVal Y As Integer, ByVal CX As Integer, ByVal CY As Integer, ByVal wFlags As Integer) As Boolean
 
-  ''' <summary>
-  ''' Fills ComboDR with the descriptions of installed capture drivers and remembers PBox as the
-  ''' preview host. SetDevice treats the combo position as the driver index, so the two only match
-  ''' when the found drivers are numbered from 0 without gaps.
-  ''' </summary>
-  Public Sub InitialiseCapDevice(ByVal ComboDR As System.Windows.Forms.ToolStripComboBox, ByVal PBox As PictureBox)
-
-    Dim lpzCapName As String
-
-    ' Initialise webcam for capture
-    MainPB = PBox
-    ' The 80-character buffers must be at least as long as the 80 passed as cbName and cbVer
-    ' below, or the driver could write past them.
-    Dim strName As New String(Chr(0), 80)
-    Dim strVer As New String(Chr(0), 80)
-    ' This local RetVal hides the module-level RetVal.
-    Dim RetVal, I As Integer
-
-    ' Initialise webcam for capture
-    For I = 0 To 20
-      RetVal = capGetDriverDescriptionA(I, strName, 80, strVer, 80)
-      ' The Boolean result converts to -1 or 0, so any nonzero value means a driver was found.
-      If RetVal Then
-        lpzCapName = TrimNull(strName)
-        ComboDR.Items.Add(lpzCapName)
-      End If
-    Next I
-    If ComboDR.Items.Count > 0 Then
-      ' This raises SelectedIndexChanged. frmMain's handler starts with OldIndex 0, so selecting
-      ' index 0 here does not trigger a reconnect.
-      ComboDR.SelectedIndex = 0
-    End If
-
-  End Sub
 
 
-  ''' <summary>
-  ''' lpThisCapDevice starts at 0, and SetDevice and ShowCapturePreview overwrite it. The disconnect
-  ''' is therefore sent unless something has set it to -1.
-  ''' </summary>
-  Public Sub CloseCapDevice()
-    'the selected value Is the index
-    If lpThisCapDevice <> -1 Then
-      SendMessage(hHwnd, WM_CAP_DISCONNECT, 0, 0)
-      DestroyWindow(hHwnd)
-    End If
-  End Sub
   ''' <summary>
   ''' Cuts the string at the first Chr(0), as left by native buffers. InStr is 1-based, hence nPos -
   ''' 1. For example, "Cam" &amp; Chr(0) gives nPos 4 and Substring(0, 3) = "Cam". A string with no
@@ -416,22 +302,6 @@ Partial Public Module modCapture
 
 
 #Region "Capture Functions"
-  ''' <summary>
-  ''' Connects driver CapIndex to hHwnd and, on success, turns preview on. The index is recorded
-  ''' before the connect attempt, so it stays recorded even when the connect fails.
-  ''' </summary>
-  Public Function SetDevice(ByVal CapIndex As Integer) As Boolean
-    Dim RetVal As Integer
-    lpThisCapDevice = CapIndex
-    ' Connect the webcam driver to the window
-    RetVal = SendMessage(hHwnd, WM_CAP_DRIVER_CONNECT, CapIndex, 0)
-    If RetVal Then
-      ' Initialise the New driver
-      SendMessage(hHwnd, WM_CAP_SET_PREVIEW, -1, 0) 'preview
-      Return True
-    Else : Return False
-    End If
-  End Function
 
 #End Region
 
@@ -515,28 +385,6 @@ Partial Public Module modCapture
 
 #End Region
 
-  ''' <summary>
-  ''' Connects a driver to hHwnd and enables preview. Returns False when the driver refuses the
-  ''' connection.
-  ''' </summary>
-  Public Function ShowCapturePreview() As Boolean
-    Dim RetVal As Integer
-    ' This overwrites the index SetDevice recorded, so the connect below always uses driver index
-    ' 0.
-    lpThisCapDevice = 0
-    If lpThisCapDevice < 0 Then
-      If Not ShowCapturePreview Then
-        Return False
-      End If
-    End If
-    ' Connect the webcam driver to our window
-    RetVal = SendMessage(hHwnd, WM_CAP_DRIVER_CONNECT, lpThisCapDevice, 0)
-    If RetVal Then
-      ' Initialise the driver
-      SendMessage(hHwnd, WM_CAP_SET_PREVIEW, -1, 0)
-    Else : Return False
-    End If
-  End Function
 
   ''' <summary>
   ''' Registers fpProc as the error callback on hCapHWnd, not hHwnd. The result is kept in BaseTmp
@@ -554,5 +402,379 @@ Partial Public Module modCapture
 
 
   End Function
+
+    'Capture API constants
+    Private Const HWND_BOTTOM As Short = 1
+
+    Public Const WM_USER As Integer = &H400S
+    Public Const WM_CAP_START As Integer = WM_USER
+    Public Const WM_CAP_GET_CAPSTREAMPTR As Integer = WM_CAP_START + 1
+    Public Const WM_CAP_SET_CALLBACK_ERROR As Integer = WM_CAP_START + 2
+    Public Const WM_CAP_SET_CALLBACK_STATUS As Integer = WM_CAP_START + 3
+    Public Const WM_CAP_SET_CALLBACK_YIELD As Integer = WM_CAP_START + 4
+    Public Const WM_CAP_SET_CALLBACK_FRAME As Integer = WM_CAP_START + 5
+    Public Const WM_CAP_SET_CALLBACK_VIDEOSTREAM As Integer = WM_CAP_START + 6
+    Public Const WM_CAP_SET_CALLBACK_WAVESTREAM As Integer = WM_CAP_START + 7
+    Public Const WM_CAP_GET_USER_DATA As Integer = WM_CAP_START + 8
+    Public Const WM_CAP_SET_USER_DATA As Integer = WM_CAP_START + 9
+
+    Public Const WM_CAP_DRIVER_CONNECT As Integer = WM_CAP_START + 10
+    Public Const WM_CAP_DRIVER_DISCONNECT As Integer = WM_CAP_START + 11
+    Public Const WM_CAP_DRIVER_GET_NAME As Integer = WM_CAP_START + 12
+    Public Const WM_CAP_DRIVER_GET_VERSION As Integer = WM_CAP_START + 13
+    Public Const WM_CAP_DRIVER_GET_CAPS As Integer = WM_CAP_START + 14
+
+    Public Const WM_CAP_FILE_SET_CAPTURE_FILE As Integer = WM_CAP_START + 20
+    Public Const WM_CAP_FILE_GET_CAPTURE_FILE As Integer = WM_CAP_START + 21
+    Public Const WM_CAP_FILE_ALLOCATE As Integer = WM_CAP_START + 22
+    Public Const WM_CAP_FILE_SAVEAS As Integer = WM_CAP_START + 23
+    Public Const WM_CAP_FILE_SET_INFOCHUNK As Integer = WM_CAP_START + 24
+    Public Const WM_CAP_FILE_SAVEDIB As Integer = WM_CAP_START + 25
+
+    Public Const WM_CAP_EDIT_COPY As Integer = WM_CAP_START + 30
+
+    Public Const WM_CAP_SET_AUDIOFORMAT As Integer = WM_CAP_START + 35
+    Public Const WM_CAP_GET_AUDIOFORMAT As Integer = WM_CAP_START + 36
+
+    Public Const WM_CAP_DLG_VIDEOFORMAT As Integer = WM_CAP_START + 41
+    Public Const WM_CAP_DLG_VIDEOSOURCE As Integer = WM_CAP_START + 42
+    Public Const WM_CAP_DLG_VIDEODISPLAY As Integer = WM_CAP_START + 43
+    Public Const WM_CAP_GET_VIDEOFORMAT As Integer = WM_CAP_START + 44
+    Public Const WM_CAP_SET_VIDEOFORMAT As Integer = WM_CAP_START + 45
+    Public Const WM_CAP_DLG_VIDEOCOMPRESSION As Integer = WM_CAP_START + 46
+
+    Public Const WM_CAP_SET_PREVIEW As Integer = WM_CAP_START + 50
+    Public Const WM_CAP_SET_OVERLAY As Integer = WM_CAP_START + 51
+    Public Const WM_CAP_SET_PREVIEWRATE As Integer = WM_CAP_START + 52
+    Public Const WM_CAP_SET_SCALE As Integer = WM_CAP_START + 53
+    Public Const WM_CAP_GET_STATUS As Integer = WM_CAP_START + 54
+    Public Const WM_CAP_SET_SCROLL As Integer = WM_CAP_START + 55
+
+    Public Const WM_CAP_GRAB_FRAME As Integer = WM_CAP_START + 60
+    Public Const WM_CAP_GRAB_FRAME_NOSTOP As Integer = WM_CAP_START + 61
+
+    Public Const WM_CAP_SEQUENCE As Integer = WM_CAP_START + 62
+    Public Const WM_CAP_SEQUENCE_NOFILE As Integer = WM_CAP_START + 63
+    Public Const WM_CAP_SET_SEQUENCE_SETUP As Integer = WM_CAP_START + 64
+    Public Const WM_CAP_GET_SEQUENCE_SETUP As Integer = WM_CAP_START + 65
+    Public Const WM_CAP_SET_MCI_DEVICE As Integer = WM_CAP_START + 66
+    Public Const WM_CAP_GET_MCI_DEVICE As Integer = WM_CAP_START + 67
+    Public Const WM_CAP_STOP As Integer = WM_CAP_START + 68
+    Public Const WM_CAP_ABORT As Integer = WM_CAP_START + 69
+
+    Public Const WM_CAP_SINGLE_FRAME_OPEN As Integer = WM_CAP_START + 70
+    Public Const WM_CAP_SINGLE_FRAME_CLOSE As Integer = WM_CAP_START + 71
+    Public Const WM_CAP_SINGLE_FRAME As Integer = WM_CAP_START + 72
+
+    Public Const WM_CAP_PAL_OPEN As Integer = WM_CAP_START + 80
+    Public Const WM_CAP_PAL_SAVE As Integer = WM_CAP_START + 81
+    Public Const WM_CAP_PAL_PASTE As Integer = WM_CAP_START + 82
+    Public Const WM_CAP_PAL_AUTOCREATE As Integer = WM_CAP_START + 83
+    Public Const WM_CAP_PAL_MANUALCREATE As Integer = WM_CAP_START + 84
+
+    ' Following added post VFW 1.1 
+
+    Public Const WM_CAP_SET_CALLBACK_CAPCONTROL As Integer = WM_CAP_START + 85
+
+    Public Const WM_CAP_END As Integer = WM_CAP_SET_CALLBACK_CAPCONTROL
+
+
+    'Key APIs
+    Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByRef lParam As CAPSTATUS) As Boolean
+    Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByRef lParam As CAPDRIVERCAPS) As Boolean
+    Private Declare Function SendMessageLong Lib "user32" Alias "SendMessageA" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Long
+    Private Declare Function DestroyWindow Lib "user32" (ByVal hndw As Integer) As Boolean
+    ''' <summary>
+    ''' Creates the Video for Windows capture window. A VB Declare with no charset marshals strings as
+    ''' ANSI, which matches the "A" entry point.
+    ''' </summary>
+    Private Declare Function capCreateCaptureWindowA Lib "avicap32.dll" (ByVal lpszWindowName As String, ByVal dwStyle As Integer, ByVal x As Integer, ByVal y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hWndParent As Integer, ByVal nID As Integer) As Integer
+    Private Declare Function capGetDriverDescriptionA Lib "avicap32.dll" (ByVal wDriver As Short, ByVal lpszName As String, ByVal cbName As Integer, ByVal lpszVer As String, ByVal cbVer As Integer) As Boolean
+
+    'Dialog Boxes
+    'frmCamera - this where all capture occurs
+    Public Structure CAPDRIVERCAPS
+        Dim wDeviceIndex As Integer
+        Dim fHasOverlay As Integer
+        Dim fHasDlgVideoSource As Integer
+        Dim fHasDlgVideoFormat As Integer
+        Dim fHasDlgVideoDisplay As Integer
+        Dim fCaptureInitialized As Integer
+        Dim fDriverSuppliesPalettes As Integer
+        Dim hVideoIn As Integer
+        Dim hVideoOut As Integer
+        Dim hVideoExtIn As Integer
+        Dim hVideoExtOut As Integer
+    End Structure
+    Public Structure CAPSTATUS
+        Dim uiImageWidth As Integer
+        Dim uiImageHeight As Integer
+        Dim fLiveWindow As Integer
+        Dim fOverlayWindow As Integer
+        Dim fScale As Integer
+        Dim ptScroll As ppoint
+        Dim fUsingDefaultPalette As Integer
+        Dim fAudioHardware As Integer
+        Dim fCapFileExists As Integer
+        Dim dwCurrentVideoFrame As Integer
+        Dim dwCurrentVideoFramesDropped As Integer
+        Dim dwCurrentWaveSamples As Integer
+        Dim dwCurrentTimeElapsedMS As Integer
+        Dim hPalCurrent As Integer
+        Dim fCapturingNow As Integer
+        Dim dwReturn As Integer
+        Dim wNumVideoAllocated As Integer
+        Dim wNumAudioAllocated As Integer
+    End Structure
+    Public Structure ppoint
+        Dim X As Integer
+        Dim Y As Integer
+    End Structure
+    Public frmCamera As New frmCamera
+    Dim iDevice As Integer = 0                                              'Current device ID
+    Friend hHwnd As Integer
+    Dim MyPictureCamera As PictureBox
+    Dim lstDevices As ToolStripComboBox
+
+    'Load only those capture devices
+    Private Sub LoadDeviceList()
+        Dim bReturn As Boolean
+        Try
+            Dim dvcName As String = Space(100)                              'Make space for data
+            Dim dvcVersion As String = Space(100)                           'Make space for data
+            Dim x As Integer = 0
+            Do
+                bReturn = capGetDriverDescriptionA(x, dvcName, 100, dvcVersion, 100)
+                If bReturn Then lstDevices.Items.Add(TrimNull(dvcName))       'Add the device to the list box
+                x += 1
+            Loop While bReturn = True
+            If lstDevices.SelectedIndex = -1 And lstDevices.Items.Count > 0 Then lstDevices.SelectedIndex = 0
+        Catch ex As Exception
+            ' no capture devices to use
+        End Try
+
+    End Sub
+    Private Function OpenPreviewWindow() As String                          'Load preview window, (True - Open preview window)
+        Dim bStatus As Boolean
+        Dim iTop, iLeft, iHeight, iWidth As Integer
+        Try
+            iTop = MyPictureCamera.Height
+            iLeft = MyPictureCamera.Width
+            iWidth = 640                                                    'Size of window
+            iHeight = 480
+            hHwnd = capCreateCaptureWindowA(iDevice, WS_VISIBLE Or WS_CHILD, 0, 0, iWidth, iHeight, MyPictureCamera.Handle.ToInt32, 0)                                                           'Open the capture window
+            bStatus = SendMessage(hHwnd, WM_CAP_DRIVER_CONNECT, iDevice, 0) 'Connect to the device
+
+            If bStatus Then
+                SendMessage(hHwnd, WM_CAP_SET_SCALE, 0, 0)                  'Scale our data to fit the window
+                SendMessage(hHwnd, WM_CAP_SET_PREVIEWRATE, 40, 0)           'Set the preview rate
+                SendMessage(hHwnd, WM_CAP_SET_PREVIEW, True, 0)             'Turn on preview mode
+            Else
+                DestroyWindow(hHwnd)
+            End If
+            Return ""
+        Catch ex As Exception
+            Return "Err from OpenPreviewWindow: " & ex.Message
+        End Try
+    End Function
+    Private Sub ClosePreviewWindow()                                        'Reset our environment
+
+        Try
+            SendMessage(hHwnd, WM_CAP_DRIVER_DISCONNECT, iDevice, 0)            'Disconnect from the device
+            DestroyWindow(hHwnd)                                            'Close the window
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+    Public Sub InitialiseCapDevice(ByVal comboBoxDevices As ToolStripComboBox, ByVal pictureboxCapture As PictureBox)
+        Try
+            Static bFirstTime As Boolean = True
+            MyPictureCamera = pictureboxCapture
+            lstDevices = comboBoxDevices
+            If bFirstTime Then
+                bFirstTime = False
+                LoadDeviceList()
+            End If
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+
+
+    End Sub
+    Public Sub SetDevice(ByVal iDeviceID As Integer)
+        iDevice = iDeviceID
+    End Sub
+    Public Sub ShowCapturePreview()
+        Dim strError As String
+        strError = OpenPreviewWindow()
+        If strError = "" Then
+            ' ok
+        Else
+            MsgBox(strError)
+            AppendToErrorLog(strError)
+        End If
+    End Sub
+    Public Sub CloseCapDevice()
+        Try
+            ClosePreviewWindow()
+            MyPictureCamera = Nothing
+            lstDevices = Nothing
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Sub
+    Public Function capDlgVideoFormat(ByVal lwnd As Long) As Boolean
+        'Sets the format of the video data that is captured by
+        'the capture window. Format is dependant on type of
+        'digitising hardware being used. Dialog may vary depending
+        'on the hardware and is not part of the VfW spec.
+        Try
+            capDlgVideoFormat = SendMessage(lwnd, WM_CAP_DLG_VIDEOFORMAT, 0, 0)
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capDlgVideoDisplay(ByVal lwnd As Long) As Boolean
+        'Displays the dialog that allows the user to specify the
+        'characteristics of the display image (contrast, brightness etc)
+        'This dialog may vary with hardware and is not part of the VfW spec.
+        Try
+            capDlgVideoDisplay = SendMessage(lwnd, WM_CAP_DLG_VIDEODISPLAY, 0, 0)
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capDlgVideoSource(ByVal lwnd As Long) As Boolean
+        'Displays a dialog that allows the user to specify the characteristics
+        'of the digitising hardware. This dialog varies with hardware and is not
+        'part of the VfW spec.
+        Try
+            capDlgVideoSource = SendMessage(lwnd, WM_CAP_DLG_VIDEOSOURCE, 0, 0)
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capFileSaveDIB(ByVal lwnd As Long, ByVal szName As String) As Boolean
+        'szName paramter points to a null terminated string specifying the filename for the bitmap
+        'file in which the DIB that was last captured will be saved
+        Dim bStatus As Boolean
+        Dim bReturn As Boolean
+        Try
+            bStatus = SendMessage(lwnd, WM_CAP_GRAB_FRAME, 0, 0)                'Grap a frame
+            bReturn = SendMessageString(lwnd, WM_CAP_FILE_SAVEDIB, 0, szName)         'Save the dib
+            SendMessage(hHwnd, WM_CAP_SET_PREVIEW, True, 0)                     'Turn on preview mode
+            If bStatus = False Or bReturn = False Then
+                Return False
+            Else
+                Return True
+            End If
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capOverlay(ByVal lwnd As Long, ByVal f As Boolean) As Boolean
+        'This message tells the driver if and how to overlay the video data on the overlay surface. Here are the valid 
+        'sub-messages:
+
+        '* temp = SendMessage (hCapWnd, WM_CAP_SET_PREVIEW, False, 0);  /* turn off preview */
+
+        '* stop streaming video via DMA, this will stop the
+        '   display of video on the 8514 or VGA display, applications
+        '   can detect this message and repaint the window with
+        '   any graphics (almost all apps need to do this after stopping
+        '   an overlay...
+        'temp = SendMessage (hCapWnd, WM_CAP_SET_OVERLAY, False, 0);
+
+        '* resume
+        'temp = SendMessage (hCapWnd, WM_CAP_SET_OVERLAY, True, 0)
+        Try
+            capOverlay = SendMessage(lwnd, WM_CAP_SET_OVERLAY, f, 0)
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capPreviewScale(ByVal hCapWnd As Long, ByVal f As Boolean) As Boolean
+        Try
+            capPreviewScale = SendMessage(hHwnd, WM_CAP_SET_SCALE, True, 0)         'Scale our data to fit the window
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capPreviewRate(ByVal lwnd As Long, ByVal wMS As Integer) As Boolean
+        'Sets the rate, in milliseconds, at which the capture window displays
+        'the video data in frames. The windows cannot preview the data faster
+        'than the graphics display surface is capable of displaying the data.
+        'Note that this API applies only to frames displayed with preview mode enabled.
+        '*=================================================================*
+        '*  Macro: capPreviewRate                                          *
+        '*                                                                 *
+        '*      capPreviewRate (                                           *
+        '*          HWND hCapWnd,                                          *
+        '*          WORD  wMS                                              *
+        '*          );                                                     *
+        '*                                                                 *
+        '*  Return (BOOL):                                                 *
+        '*      TRUE if successful, else FALSE.                            *
+        '*                                                                 *
+        '*  Arguments:                                                     *
+        '*      HWND hCapWnd : Window handle of the capture                *
+        '*                     window.                                     *
+        '*                                                                 *
+        '*      WORD wMS : Display interval in milliseconds.               *
+        '*                 A value of zero maps to lowest capture          *
+        '*                 rate. A value of 1000 is one frame every        *
+        '*                 second.                                         *
+        '*                                                                 *
+        '*  Description:                                                   *
+        '*      This message will set the rate, in milliseconds,           *
+        '*      at which the capture window displays the video data        *
+        '*      in frames. The window cannot preview the data faster       *
+        '*      than the graphics display surface is capable of            *
+        '*      displaying the data. Note that this message applies        *
+        '*      only to frames displayed with preview mode enabled.        *
+        '*                                                                 *
+        '*  Defined:                                                       *
+        '*      WM_CAP_SET_PREVIEWRATE                                     *
+        '*                                                                 *
+        '*=================================================================*
+        Try
+            capPreviewRate = SendMessage(lwnd, WM_CAP_SET_PREVIEWRATE, wMS, 0)
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capGetStatus(ByVal lwnd As Long, ByRef s As CAPSTATUS) As Boolean
+        Try
+            Dim bReturn As Boolean = SendMessage(hHwnd, WM_CAP_GET_STATUS, Marshal.SizeOf(s), s) 'Recover the Capture Window capabilities
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capGetDLG(ByVal lwnd As Long, ByRef s As CAPDRIVERCAPS) As Boolean
+        Try
+            Dim bReturn As Boolean = SendMessage(hHwnd, WM_CAP_DRIVER_GET_CAPS, Marshal.SizeOf(s), s) 'Recover the Capture Window capabilities
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function VarPtr(ByVal o As Object) As Integer 'Must implement this because .net Marshal class requires strings to be pinned in some of our API calls.
+        Try
+            Dim hdl As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
+            Dim ptr As Integer = hdl.AddrOfPinnedObject   'Obtain the pointer to the string
+            hdl.Free()
+            Return ptr
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
+    Public Function capCaptureSingleFrame(ByVal hCapWnd As Long) As Boolean
+        'Directs a capture window to allocate buffers, if needed, and capture a single frame of video.
+        Try
+            capCaptureSingleFrame = (SendMessageLong(hCapWnd, WM_CAP_SINGLE_FRAME, 0, 0) <> 0)
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+        End Try
+    End Function
 
 End Module

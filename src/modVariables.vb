@@ -5,70 +5,108 @@ Imports Xceed.Ftp
 ''' across forms.
 ''' </summary>
 Module modVariables
-
-  Public MyRoute As clsRoutePrint.RouteInfo
-  Public publicRasConnected As Boolean
-  Public UserQuit As Boolean 'make it so that we can differentiate the intend of the user when clicking stop button
-  Public NoCamera As Boolean
-  'form variables
-  Public frmCameraLeft As Integer
-  Public frmCameraTop As Integer
-
-
-  'Variables corresponding to their registry key
+    Public Const Trial As Boolean = True
     Public SaveToFTP As Boolean
     Public FTPServerAddress As String
-    Public FTPServerPort As String
-    Public FTPDialup As String
     Public FTPUsername As String
     Public FTPPassword As String
+    Public FTPServerPort As String
     Public FTPFolder As String
     Public FTPInterval As Integer
-    Public LocalDir As String
     Public FTPPassiveMode As Boolean
     Public SaveLocally As Boolean
-
-
-
-  'Variables indicating end of transfer
+    Public FTPAutoStart As Boolean
+    Public FTPAnonymous As Boolean
+    Public FTPDialup As String
+    Public NoCamera As Boolean = False
+    Public UserQuit As Boolean = False
+    Public LocalDir As String
+    Public IPResolved As String
+    Public MyRoute As clsRoutePrint.Route
+    Public OpacityCamera As Double
+    Public publicRasConnected As Boolean
     Public AppTransfertIsStarted As Boolean
 
-  Public OpacityCamera As Double
-
-    ''' <summary>
-    ''' The key must already exist, as created in frmMain_Load; otherwise RegKey is Nothing.
-    ''' </summary>
+    Public frmCameraLeft As Long
+    Public frmCameraTop As Long
     Public Sub LoadFTPSetup()
-        Dim RegKey As RegistryKey
-        Dim s As String
+        Try
+            Dim regSubKey As RegistryKey
+            ' Opened writable because the dial-up value may be reset below. A missing key yields
+            ' Nothing, so the first GetValue throws and the outer Catch reports it.
+            regSubKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\ZalnoRel\MiviVio", True)
+            Dim s As String
 
-        RegKey = Registry.LocalMachine.OpenSubKey("Software\ZalnoRel\MiviVio", True)
+            s = regSubKey.GetValue("SaveToFTP")
+            SaveToFTP = (s <> "0")
+            Dim h As String
+            h = CType(regSubKey.GetValue("FTPServer"), String)
+            FTPServerAddress = h
 
-        s = RegKey.GetValue("SaveToFTP")
-        SaveToFTP = (s <> "0")
+            FTPAnonymous = IIf(regSubKey.GetValue("Anonymous") = 1, True, False)
+            If FTPAnonymous Then
+                FTPUsername = "anonymous"
+                FTPPassword = "guest"
+            Else
+                FTPUsername = CType(regSubKey.GetValue("FTPUsername"), String)
+                FTPPassword = Decrypt(CType(regSubKey.GetValue("FTPPassword"), String))
+            End If
+            FTPServerPort = CType(regSubKey.GetValue("FTPPort"), String)
+            Try
+                Dim hostinfo As System.Net.IPHostEntry = System.Net.Dns.GetHostEntry(FTPServerAddress)
+                Dim Ep As System.Net.IPAddress
+                Dim arrIP As System.Net.IPAddress() = hostinfo.AddressList()
+                ' Only the last address in the list is kept. If resolution fails, IPResolved keeps
+                ' whatever it held before.
+                For Each Ep In arrIP
+                    IPResolved = Ep.ToString()
+                Next
+            Catch err As Exception
+                AppendToErrorLog(err.Message & Environment.NewLine & err.StackTrace)
+            End Try
+            ' Backslashes become slashes and a leading "/" is ensured: "pics\cam" becomes "/pics/cam",
+            ' and "" becomes "/".
+            FTPFolder = AddLeadingBackSlashN(CType(regSubKey.GetValue("FTPDir"), String).Replace("\", "/"))
+            ' Seconds become milliseconds plus 10, e.g. a stored "5" gives 5010.
+            FTPInterval = CInt(Val(regSubKey.GetValue("FTPInterval")) * 1000 + 10)
+            FTPPassiveMode = CBool(regSubKey.GetValue("FTPPassiveMode"))
+            SaveLocally = CBool(regSubKey.GetValue("SaveLocally"))
+            FTPAutoStart = IIf(regSubKey.GetValue("AutoStart") = 1, True, False)
+            LocalDir = CType(regSubKey.GetValue("LocalDir"), String)
+            FTPDialup = CType(regSubKey.GetValue("Dialup"), String)
+            Dim exist As Boolean
+            Try
+                Dim collDialUp As New ArrayList
+                Dim lstForList1 As New ListBox
+                Dim rasList As ModRasEntry.RASENTRYNAME() = ModRasEntry.GetRasEntries
+                Dim itemIndex As Integer
+                ' An empty entry list runs no iterations, so the stored name is reset to "Not
+                ' Set". FTPDialup still keeps the name read above.
+                For itemIndex = 0 To UBound(rasList)
+                    If rasList(itemIndex).EntryName = FTPDialup Then
+                        exist = True
+                    End If
+                Next
+                If exist = False Then
+                    regSubKey.SetValue("Dialup", "Not Set")
+                End If
+            Catch err As Exception
+                AppendToErrorLog(err.Message & Environment.NewLine & err.StackTrace)
+            End Try
 
-        FTPServerAddress = RegKey.GetValue("FTPServer")
-        FTPServerPort = RegKey.GetValue("FTPPort")
-        FTPDialup = RegKey.GetValue("Dialup")
 
-
-        FTPUsername = RegKey.GetValue("FTPUsername")
-        FTPPassword = RegKey.GetValue("FTPPassword")
-        ' Backslashes become slashes and a leading "/" is ensured: "pics\cam" becomes "/pics/cam",
-        ' and "" becomes "/".
-        FTPFolder = AddLeadingBackSlashN(RegKey.GetValue("FTPDir").Replace("\", "/"))
-
-        ' Val returns 0 for non-numeric text, and 0 becomes a 1 ms timer interval in
-        ' TimerSend_Tick.
-        FTPInterval = CInt(Val(RegKey.GetValue("FTPInterval")))
-
-        LocalDir = RegKey.GetValue("LocalDir")
-
-        FTPPassiveMode = (Val(RegKey.GetValue("FTPPassiveMode")) <> 0)
-        SaveLocally = (Val(RegKey.GetValue("SaveLocally")) <> 0)
-
-        RegKey.Close()
-
+            frmCameraLeft = CLng(Val(regSubKey.GetValue("CameraPosX")))
+            frmCameraTop = CLng(Val(regSubKey.GetValue("CameraPosY")))
+            regSubKey.Close()
+        Catch err As Exception
+            Try
+                ' Shows the inner exception's message when there is one, because it usually
+                ' carries the specific cause.
+                frmMain.DisplayMessage(If(err.InnerException IsNot Nothing, err.InnerException.Message, err.Message))
+            Catch ex As Exception
+                AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+            End Try
+        End Try
     End Sub
 
 
@@ -88,27 +126,35 @@ Module modVariables
         End If
     End Function
 
-    'This function recursively add leading zeros of n total length
-    Public Function AddLeadingZero(ByRef s As String, ByVal len As Integer) As String
-        If s.Length >= len Then
-            Return s
-        Else
-            s = "0" & s
-            Return AddLeadingZero(s, len)
-        End If
-
+    ''' <summary>
+    ''' S is ByRef, so the caller's string is padded too. For example, "7" with n = 3 gives "007". A
+    ''' string already n or longer is returned unchanged.
+    ''' </summary>
+    Public Function AddLeadingZero(ByRef S As String, ByVal n As Integer) As String
+        Dim i As Integer
+        Try
+            For i = S.Length + 1 To n
+                S = "0" + S
+            Next i
+            AddLeadingZero = S
+        Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
+            AddLeadingZero = S
+        End Try
     End Function
 
-    Public Sub DeleteFiles(ByVal folder As String, ByVal ext As String)
-        Dim s As String
-        ' Dir() with no arguments continues the enumeration started by the pattern call. Any other
-        ' Dir call made in between restarts that shared state.
-        s = Dir(folder & "\" & "*." & ext)
-        Do While s <> ""
-            Kill(folder & "\" & s)
-            s = Dir()
-        Loop
-
+    Public Sub DeleteFiles(ByVal directory As String, ByVal extension As String)
+        Try
+            ' The extension is given without its dot. If a delete fails, the error is logged and
+            ' files already removed stay deleted.
+            Dim files() As String = IO.Directory.GetFiles(directory, "*." & extension)
+            Dim file As String
+            For Each file In files
+                IO.File.Delete(file)
+            Next
+        Catch err As Exception
+            AppendToErrorLog(err.Message & Environment.NewLine & err.StackTrace)
+        End Try
 
     End Sub
 

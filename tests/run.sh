@@ -1,0 +1,9 @@
+#!/bin/bash
+# Builds MiviVio, its stand-ins and its tests, then runs the tests under Mono and Xvfb.
+set -eu
+cd "$(dirname "$0")/.."
+install -m 755 stubs/windows/route.sh /route.exe
+install -m 755 stubs/windows/rasphone.sh /rasphone.exe
+dotnet build tests/MiviVio.Tests/MiviVio.Tests.vbproj
+cd tests/MiviVio.Tests/bin/Debug/net48
+MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono xunit.console.exe MiviVio.Tests.dll -noappdomain -parallel none
