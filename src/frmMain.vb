@@ -308,6 +308,8 @@ Public Class frmMain
     Dim reg As RegistryKey
     Try
       UserQuit = True
+      ' The owned camera window is closed first, so that its FormClosing records where it stands.
+      frmCamera.Close()
       reg = Registry.LocalMachine.OpenSubKey("SOFTWARE\ZalnoRel\MiviVio", True)
       reg.SetValue("CameraPosX", frmCameraLeft)
       reg.SetValue("CameraPosY", frmCameraTop)
@@ -1109,7 +1111,7 @@ Public Class frmMain
 
       ' With LocalDir "c:\MiviVioPictures" this gives
       ' "c:\MiviVioPictures\picYYYY-MM-DD_HHhMMmSSs", without an extension.
-      TimeStamp = LocalDir & "\pic" & Now.Year & "-" & AddLeadingZero(CStr(Now.Month), 2) & "-" & AddLeadingZero(CStr(Now.Day), 2) & "_" & AddLeadingZero(CStr(Now.Hour), 2) & "h" & AddLeadingZero(CStr(Now.Minute), 2) & "m" & AddLeadingZero(CStr(Now.Second), 2) & "s"
+      TimeStamp = Path.Combine(LocalDir, "pic" & Now.Year & "-" & AddLeadingZero(CStr(Now.Month), 2) & "-" & AddLeadingZero(CStr(Now.Day), 2) & "_" & AddLeadingZero(CStr(Now.Hour), 2) & "h" & AddLeadingZero(CStr(Now.Minute), 2) & "m" & AddLeadingZero(CStr(Now.Second), 2) & "s")
       ' Take Snapshot 
       a = capFileSaveDIB(hHwnd, TimeStamp & ".bmp")
 

@@ -7,6 +7,7 @@ Imports Microsoft.Win32
 ''' runs test code on that UI thread.
 ''' </summary>
 Public Class RunningProgram
+    Implements IDisposable
     Public Shared ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "mivivio-tests-" & Process.GetCurrentProcess().Id)
     Public Shared ReadOnly SystemRoot As String = Path.Combine(Root, "Windows")
     Public Shared ReadOnly Pictures As String = Path.Combine(Root, "Pictures")
@@ -42,6 +43,18 @@ Public Class RunningProgram
         WaitFor(Function() UI(f, Function() f.lstConnectionInfo.Items.Count > 0), 30)
         Return f
     End Function
+
+    ''' <summary>Quits the program at the end of the tests, so that its windows close on their own thread.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If started IsNot Nothing AndAlso Not started.IsDisposed Then Quit()
+    End Sub
+
+    ''' <summary>File > Quit, then waits for the program's windows to close.</summary>
+    Public Shared Sub Quit()
+        Dim f As frmMain = Main
+        f.BeginInvoke(New Action(Sub() f.mnuQuit.PerformClick()))
+        WaitFor(Function() f.IsDisposed, 30)
+    End Sub
 
     Public Shared Function UI(Of T)(ByVal f As Control, ByVal work As Func(Of T)) As T
         Return CType(f.Invoke(work), T)
@@ -85,4 +98,9 @@ Public Class RunningProgram
                    End Sub)
         WaitFor(Function() Not Application.OpenForms.OfType(Of frmOptions).Any(), 30)
     End Sub
+End Class
+
+<CollectionDefinition("Program")>
+Public Class ProgramCollection
+    Implements ICollectionFixture(Of RunningProgram)
 End Class

@@ -1,5 +1,6 @@
 Imports Microsoft.Win32
 
+<Collection("Program")>
 Public Class StartTests
     <Fact>
     Public Sub StartOpensTheWindowsWritesTheDefaultsAndTheTrialDay()
