@@ -105,6 +105,8 @@ Public Class FtpClient
         Try
             work()
         Catch ex As Exception
+            ' A refused login leaves no session.
+            If during = FtpClientState.Logging AndAlso client IsNot Nothing Then client.Dispose()
             Throw New FtpInternalException(ex.Message, ex)
         Finally
             mBusy = False

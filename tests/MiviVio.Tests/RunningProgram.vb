@@ -13,6 +13,9 @@ Public Class RunningProgram
     Public Shared ReadOnly Pictures As String = Path.Combine(Root, "Pictures")
     Public Shared ReadOnly Stubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs"))
     Private Shared started As frmMain
+    ''' <summary>What the first start showed and wrote: status label, communications log, settings.</summary>
+    Public Shared FirstStatus, FirstLog As String
+    Public Shared FirstSettings As Dictionary(Of String, Object)
 
     Shared Sub New()
         Directory.CreateDirectory(Path.Combine(SystemRoot, "system32", "ras"))
@@ -28,7 +31,16 @@ Public Class RunningProgram
     ''' <summary>The main window of the running program, started on first use.</summary>
     Public Shared ReadOnly Property Main As frmMain
         Get
-            If started Is Nothing OrElse started.IsDisposed Then started = Start()
+            If started Is Nothing Then
+                started = Start()
+                FirstStatus = UI(started, Function() started.lblStatus.Text)
+                FirstLog = CommunicationsLog()
+                Using k As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\ZalnoRel\MiviVio")
+                    FirstSettings = k.GetValueNames().ToDictionary(Function(n) n, Function(n) k.GetValue(n))
+                End Using
+            ElseIf started.IsDisposed Then
+                started = Start()
+            End If
             Return started
         End Get
     End Property
