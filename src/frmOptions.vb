@@ -7,6 +7,8 @@ Public Class frmOptions
     ''' </summary>
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         Try
+            ' Load left FTPInterval in seconds; the saved settings are read back as OK does.
+            modVariables.LoadFTPSetup()
             If FTPAutoStart And Not UserQuit Then frmMain.Connect()
             Me.Close()
         Catch ex As Exception

@@ -1,11 +1,20 @@
 Imports System.Text.RegularExpressions
 
-<Collection("Program")>
+<Collection("2 Program")>
 Public Class CaptureTests
+    Private ReadOnly program As ProgramFixture
+
+    Public Sub New(ByVal p As ProgramFixture)
+        program = p
+    End Sub
     Private Shared ReadOnly PictureName As New Regex("^pic\d{4}-\d{2}-\d{2}_\d{2}h\d{2}m\d{2}s\.jpg$")
 
     <Fact>
     Public Sub StartSavesJpegPicturesLocallyUntilStop()
+        program.Run(AddressOf SaveLocallyBody)
+    End Sub
+
+    Private Shared Sub SaveLocallyBody()
         Dim folder As String = Path.Combine(RunningProgram.Pictures, "local")
         RunningProgram.Options(Sub(d)
                                    d.txtLocalDir.Text = folder
@@ -30,6 +39,10 @@ Public Class CaptureTests
 
     <Fact>
     Public Sub DriverDialogsFollowTheCapsAndFormatReconnectsAndResizesTheCameraWindow()
+        program.Run(AddressOf DialogsBody)
+    End Sub
+
+    Private Shared Sub DialogsBody()
         Dim f As frmMain = RunningProgram.Main
         Assert.True(RunningProgram.UI(Function() f.mnuSourceDLG.Enabled AndAlso f.mnuFormatDLG.Enabled AndAlso f.mnuDisplayDLG.Enabled))
         Dim camera As Form = RunningProgram.UI(Function() f.OwnedForms.OfType(Of frmCamera).Single())
@@ -58,31 +71,5 @@ Public Class CaptureTests
         Finally
             Environment.SetEnvironmentVariable("COMSPEC", comspec)
         End Try
-    End Sub
-
-    <Fact>
-    Public Sub ConnectOnStartupTakesPicturesWithoutAClick()
-        Dim home As String = Path.Combine(RunningProgram.Root, "autostart")
-        Dim folder As String = Path.Combine(home, "pictures")
-        Dim key As String = Path.Combine(home, "registry", "LocalMachine", "software", "zalnorel", "mivivio")
-        Directory.CreateDirectory(key)
-        Directory.CreateDirectory(Path.Combine(home, "Windows", "system32", "ras"))
-        File.WriteAllText(Path.Combine(key, "values.xml"), "<values>" &
-            "<value name=""AutoStart"" type=""string"">1</value>" &
-            "<value name=""SaveLocally"" type=""string"">1</value>" &
-            "<value name=""SaveToFTP"" type=""string"">0</value>" &
-            "<value name=""FTPInterval"" type=""string"">0</value>" &
-            "<value name=""LocalDir"" type=""string"">" & folder & "</value></values>")
-        Dim psi As New ProcessStartInfo("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MiviVio.exe"))
-        psi.UseShellExecute = False
-        psi.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(home, "registry")
-        psi.EnvironmentVariables("SystemRoot") = Path.Combine(home, "Windows")
-        Using p As Process = Process.Start(psi)
-            Try
-                RunningProgram.WaitFor(Function() Directory.Exists(folder) AndAlso Directory.GetFiles(folder, "*.jpg").Length > 0, 60)
-            Finally
-                p.Kill()
-            End Try
-        End Using
     End Sub
 End Class

@@ -38,10 +38,10 @@ Public Class LocalFtpServer
         End Try
     End Function
 
-    ''' <summary>The JPEG files in a folder of the server once they open as pictures.</summary>
-    Public Function Pictures(ByVal subFolder As String) As String()
+    ''' <summary>The JPEG files in a folder once they open as whole pictures.</summary>
+    Public Shared Function PicturesIn(ByVal folder As String) As String()
         Dim done As New List(Of String)
-        For Each p As String In Directory.GetFiles(Path.Combine(Folder, subFolder), "*.jpg")
+        For Each p As String In Directory.GetFiles(folder, "*.jpg")
             Try
                 Using img As Image = Image.FromFile(p)
                     If img.Width = 320 Then done.Add(p)
