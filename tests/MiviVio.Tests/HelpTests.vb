@@ -37,8 +37,8 @@ Public Class HelpTests
     Private Shared Sub LicenseBody()
         Dim d As frmLicense = RunningProgram.OpenDialog(Of frmLicense)(RunningProgram.Main.LicenseAgreementToolStripMenuItem)
         Try
+            RunningProgram.WaitFor(Function() CStr(d.Invoke(Function() d.txtLicense.Text)).Contains("MiviVio 2.0 License Agreement"), 10)
             Dim text As String = d.Invoke(Function() d.txtLicense.Text)
-            Assert.Contains("MiviVio 2.0 License Agreement", text)
             Assert.Contains("thirty (30) days", text)
             Dim pages As Integer
             d.Invoke(Sub()
