@@ -13,6 +13,7 @@ Public Class FtpClient
     Private mState As FtpClientState = FtpClientState.Idle
     Private mBusy As Boolean
     Private aborting As Boolean
+    Private ReadOnly gate As New Object
 
     Public Event StateChanged(ByVal sender As Object, ByVal e As EventArgs)
     Public Event ReplyReceived(ByVal sender As Object, ByVal e As ReplyReceivedEventArgs)
@@ -86,12 +87,16 @@ Public Class FtpClient
     End Sub
 
     Public Sub Disconnect()
+        Dim session As Fluent.FtpClient
+        SyncLock gate
+            session = client
+            client = Nothing
+        End SyncLock
         Try
-            If client IsNot Nothing AndAlso client.IsConnected Then client.Disconnect()
+            If session IsNot Nothing AndAlso session.IsConnected Then session.Disconnect()
         Catch ex As Exception
             Throw New FtpInternalException(ex.Message, ex)
         Finally
-            client = Nothing
             mBusy = False
             SetState(FtpClientState.Idle)
             RaiseEvent Disconnected(Me, EventArgs.Empty)
@@ -109,8 +114,11 @@ Public Class FtpClient
             If during = FtpClientState.Logging AndAlso client IsNot Nothing Then client.Dispose()
             Throw New FtpInternalException(ex.Message, ex)
         Finally
-            mBusy = False
-            SetState(If(Connected, FtpClientState.Ready, FtpClientState.Idle))
+            ' An operation that ends while Disconnect runs on another thread leaves the client Idle.
+            SyncLock gate
+                mBusy = False
+                SetState(If(Connected, FtpClientState.Ready, FtpClientState.Idle))
+            End SyncLock
         End Try
     End Sub
 

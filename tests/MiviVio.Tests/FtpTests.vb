@@ -28,9 +28,15 @@ Public Class FtpTests
                                End Sub)
     End Sub
 
+    Private Shared Function Disconnections() As Integer
+        Return RunningProgram.UI(Function() RunningProgram.Main.lstConnectionInfo.Items.Cast(Of String).Count(Function(l) l.EndsWith(vbTab & "Disconnected")))
+    End Function
+
     Private Shared Sub StopAndCheckDisconnected()
+        Dim before As Integer = Disconnections()
         RunningProgram.UI(Sub() RunningProgram.Main.cmdStop.PerformClick())
-        RunningProgram.WaitFor(Function() RunningProgram.CommunicationsLog().Contains("Disconnected"), 30)
+        RunningProgram.WaitFor(Function() Disconnections() > before, 30)
+        Thread.Sleep(1000)
         Assert.Equal("Welcome to MiviVio", RunningProgram.UI(Function() RunningProgram.Main.lblStatus.Text))
     End Sub
 
