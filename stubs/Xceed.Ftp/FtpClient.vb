@@ -114,11 +114,16 @@ Public Class FtpClient
             If during = FtpClientState.Logging AndAlso client IsNot Nothing Then client.Dispose()
             Throw New FtpInternalException(ex.Message, ex)
         Finally
-            ' An operation that ends while Disconnect runs on another thread leaves the client Idle.
+            ' An operation that ends while Disconnect runs on another thread leaves the client Idle:
+            ' the state is taken under the lock that Disconnect takes, the event is raised outside it.
+            Dim changed As Boolean
             SyncLock gate
                 mBusy = False
-                SetState(If(Connected, FtpClientState.Ready, FtpClientState.Idle))
+                Dim value As FtpClientState = If(Connected, FtpClientState.Ready, FtpClientState.Idle)
+                changed = mState <> value
+                mState = value
             End SyncLock
+            If changed Then RaiseEvent StateChanged(Me, EventArgs.Empty)
         End Try
     End Sub
 

@@ -13,7 +13,7 @@ case "${1^^}" in
     echo "$2 $4 $5 $addr $7" >> "$added" ;;
   DELETE)
     [ $# -ge 2 ] || { echo "route: bad DELETE" >&2; exit 1; }
-    [ -f "$added" ] && { grep -v "^$2 " "$added" > "$added.new"; mv "$added.new" "$added"; } ;;
+    [ -f "$added" ] && { grep -v "^$2 " "$added" > "$added.$$"; mv -f "$added.$$" "$added"; } ;;
   *) echo "route: only ADD and DELETE are supported" >&2; exit 1 ;;
 esac
 exit 0

@@ -31,7 +31,9 @@ Public Class CaptureTests
         Using img As Image = Image.FromFile(pictures(0))
             Assert.Equal(New Size(320, 240), img.Size)
         End Using
-        Assert.Empty(Directory.GetFiles(folder, "*.bmp"))
+        ' Stop may abort the pass that is converting the newest picture; no older one keeps its .bmp.
+        Array.Sort(pictures)
+        Assert.All(pictures.Take(pictures.Length - 1), Sub(p) Assert.False(File.Exists(Path.ChangeExtension(p, ".bmp"))))
         Assert.Contains("Local saving stopped", RunningProgram.CommunicationsLog())
         Thread.Sleep(1500)
         Assert.Equal(pictures.Length, Directory.GetFiles(folder, "*.jpg").Length)

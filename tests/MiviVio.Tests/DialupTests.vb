@@ -71,7 +71,8 @@ Public Class DialupTests
         Try
             RunningProgram.WaitFor(Function() Not File.Exists(Connected), 30)
             RunningProgram.WaitFor(Function() Light(f.lblDialup) = "off", 10)
-            Assert.DoesNotContain("127.0.0.1 ", File.ReadAllText(Path.Combine(RunningProgram.SystemRoot, "system32", "routes.added")))
+            Dim routes As String = Path.Combine(RunningProgram.SystemRoot, "system32", "routes.added")
+            RunningProgram.WaitFor(Function() Not File.ReadAllText(routes).Contains("127.0.0.1 "), 10)
         Finally
             StopCapture()
         End Try
