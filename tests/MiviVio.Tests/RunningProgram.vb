@@ -111,8 +111,13 @@ Public Class RunningProgram
     End Function
 
     Public Shared Sub WaitFor(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
+        ' A control that is still being filled may throw when read: that counts as not yet.
         Dim limit As Date = Now.AddSeconds(seconds)
-        Do Until condition()
+        Do
+            Try
+                If condition() Then Return
+            Catch ex As Exception When Now <= limit
+            End Try
             If Now > limit Then Throw New TimeoutException("condition not met in " & seconds & " s")
             Thread.Sleep(100)
         Loop
