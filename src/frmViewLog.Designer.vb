@@ -39,7 +39,6 @@ Partial Class frmViewLog
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.txtLog.Location = New System.Drawing.Point(12, 12)
-        Me.txtLog.MaxLength = 0
         Me.txtLog.Multiline = True
         Me.txtLog.Name = "txtLog"
         Me.txtLog.ReadOnly = True

@@ -9,4 +9,5 @@ pgrep -x cupsd > /dev/null || cupsd
 lpstat -v PDF > /dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd
 dotnet build tests/MiviVio.Tests/MiviVio.Tests.vbproj
 cd tests/MiviVio.Tests/bin/Debug/net48
+rm -f LogError.txt routePrint.txt
 HOME=$(mktemp -d) MONO_IOMAP=all timeout 1800 xvfb-run -a -s "-screen 0 1280x1024x24" mono xunit.console.exe MiviVio.Tests.dll -noappdomain -parallel none
