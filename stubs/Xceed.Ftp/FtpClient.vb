@@ -73,11 +73,15 @@ Public Class FtpClient
             Sub()
                 client.Config.DataConnectionType = If(PassiveTransfer, Fluent.FtpDataConnectionType.AutoPassive, Fluent.FtpDataConnectionType.PORT)
                 client.Config.UploadDataType = If(RepresentationType = RepresentationType.Binary, Fluent.FtpDataType.Binary, Fluent.FtpDataType.ASCII)
-                client.UploadFile(localPath, remotePath, If(resumeTransfer, Fluent.FtpRemoteExists.Resume, Fluent.FtpRemoteExists.Overwrite), False, Fluent.FtpVerify.None,
-                                  Sub(p As Fluent.FtpProgress)
-                                      If aborting Then Throw New OperationCanceledException("Transfer aborted")
-                                      RaiseEvent FileTransferStatus(Me, New FileTransferStatusEventArgs(total, p.TransferredBytes))
-                                  End Sub)
+                ' The file is opened by its raw name (Mono.Posix): under MONO_IOMAP a FileStream would read
+                ' "c:\MiviVioPictures/pic.jpg" as "c:/MiviVioPictures/pic.jpg", not the file the program wrote.
+                Using local As Stream = New Mono.Unix.UnixFileInfo(localPath).OpenRead()
+                    client.UploadStream(local, remotePath, If(resumeTransfer, Fluent.FtpRemoteExists.Resume, Fluent.FtpRemoteExists.Overwrite), False,
+                                        Sub(p As Fluent.FtpProgress)
+                                            If aborting Then Throw New OperationCanceledException("Transfer aborted")
+                                            RaiseEvent FileTransferStatus(Me, New FileTransferStatusEventArgs(total, p.TransferredBytes))
+                                        End Sub)
+                End Using
             End Sub)
     End Sub
 

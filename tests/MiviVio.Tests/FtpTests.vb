@@ -11,8 +11,8 @@ Public Class FtpTests
         program = p
     End Sub
 
-    ''' <summary>Options for this machine's server: port, anonymous, password, FTP folder.</summary>
-    Private Shared Sub Settings(ByVal port As Integer, ByVal isAnonymous As Boolean, ByVal password As String, ByVal folder As String)
+    ''' <summary>Options for this machine's server: port, anonymous, password, FTP folder, local folder.</summary>
+    Private Shared Sub Settings(ByVal port As Integer, ByVal isAnonymous As Boolean, ByVal password As String, ByVal folder As String, Optional ByVal localFolder As String = Nothing)
         RunningProgram.Options(Sub(d)
                                    d.txtServer.Text = "127.0.0.1"
                                    d.txtFTPPort.Text = CStr(port)
@@ -21,7 +21,7 @@ Public Class FtpTests
                                    d.txtFTPDir.Text = folder
                                    d.optNormal.Checked = Not isAnonymous
                                    d.optAnonymous.Checked = isAnonymous
-                                   d.txtLocalDir.Text = Path.Combine(RunningProgram.Pictures, "ftp")
+                                   d.txtLocalDir.Text = If(localFolder, Path.Combine(RunningProgram.Pictures, "ftp"))
                                    d.ChkSaveToFTP.Checked = True
                                    d.chkSaveLocally.Checked = False
                                    d.cboFTPInterval.Text = "0 sec"
@@ -48,14 +48,15 @@ Public Class FtpTests
     Private Shared Sub SendBody()
         Dim port As Integer = RunningProgram.Arg(0)
         Dim folder As String = RunningProgram.Arg(1)
-        Settings(port, False, "secret", "")
+        ' The local folder is the default that a new user has.
+        Settings(port, False, "secret", "", "c:\MiviVioPictures")
         RunningProgram.UI(Sub() RunningProgram.Main.cmdStart.PerformClick())
         RunningProgram.WaitFor(Function() LocalFtpServer.PicturesIn(folder).Length >= 2, 60)
         StopAndCheckDisconnected()
         Assert.Matches(New Regex("^pic\d{4}-\d{2}-\d{2}_\d{2}h\d{2}m\d{2}s\.jpg$"), Path.GetFileName(LocalFtpServer.PicturesIn(folder)(0)))
         Assert.Contains("Login successful.", RunningProgram.CommunicationsLog())
         ' Sent pictures are removed; Stop may abort the pass that took the newest one.
-        Assert.InRange(Directory.GetFiles(Path.Combine(RunningProgram.Pictures, "ftp"), "*.jpg").Length, 0, 1)
+        Assert.InRange(Directory.GetFiles(modVariables.LocalDir, "*.jpg").Length, 0, 1)
         Dim bar As ProgressBar = RunningProgram.Main.ProgressSend
         Assert.True(RunningProgram.UI(Function() bar.Maximum > 0 AndAlso bar.Value = bar.Maximum))
     End Sub
