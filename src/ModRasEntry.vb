@@ -38,6 +38,9 @@ Friend Module ModRasEntry
             If numEntries > count Then
                 Return GetRasEntries(phonebook, numEntries)
             Else
+                ' A failed enumeration is an error; an empty phone book gives an empty array.
+                If retVal <> 0 Then Throw New System.ComponentModel.Win32Exception(retVal)
+                ReDim Preserve rasEntries(numEntries - 1)
                 Return rasEntries
             End If
         Catch ex As Exception

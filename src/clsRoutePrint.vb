@@ -72,6 +72,7 @@ Public Class clsRoutePrint
 
             End Try
         Loop
+        P.Dispose()
 
         Return ret
 
@@ -97,6 +98,7 @@ Public Class clsRoutePrint
         p0 = Process.Start(psi)
         ' Waiting here keeps the check below from reading the table before the change.
         p0.WaitForExit()
+        p0.Dispose()
         '***** end add route ***************************************
 
         Dim sReturn As String = Nothing
@@ -137,6 +139,7 @@ Public Class clsRoutePrint
 
             End Try
         Loop
+        P.Dispose()
         Return ret
     End Function
 
@@ -159,9 +162,8 @@ Public Class clsRoutePrint
         psi.WindowStyle = ProcessWindowStyle.Hidden
 
         p0 = Process.Start(psi)
-
-        p0 = Process.Start(psi)
         p0.WaitForExit()
+        p0.Dispose()
 
         Dim sReturn As String = Nothing
         Dim line As String = Nothing
@@ -198,6 +200,7 @@ Public Class clsRoutePrint
 
             End Try
         Loop
+        P.Dispose()
         Return ret
     End Function
 

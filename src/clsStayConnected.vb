@@ -57,16 +57,19 @@ Public Class clsStayConnected
 
 
                     If oRoutePrint.AddRoute(MyRoute) Then
-                        Dim mypingVPN As New System.Net.NetworkInformation.Ping
-                        Dim mypingReplyVPN As System.Net.NetworkInformation.PingReply
-                        mypingReplyVPN = mypingVPN.Send(modVariables.FTPServerAddress, 2000)
-                        If mypingReplyVPN.Status = Net.NetworkInformation.IPStatus.Success Then
-                            ToggleConnection()
+                        Try
+                            Dim mypingVPN As New System.Net.NetworkInformation.Ping
+                            Dim mypingReplyVPN As System.Net.NetworkInformation.PingReply
+                            mypingReplyVPN = mypingVPN.Send(modVariables.FTPServerAddress, 2000)
+                            If mypingReplyVPN.Status = Net.NetworkInformation.IPStatus.Success Then
+                                ToggleConnection()
 
-                        End If
-                        ' This runs only when Send returns; if Send throws, the outer Catch takes
-                        ' it and this call is skipped.
-                        oRoutePrint.DeleteRoute(MyRoute)
+                            End If
+                        Finally
+                            ' The host route is removed also when Send throws; the outer Catch
+                            ' then takes the exception.
+                            oRoutePrint.DeleteRoute(MyRoute)
+                        End Try
                     End If
 
 
@@ -96,6 +99,8 @@ Public Class clsStayConnected
                     If OldPingReply = True Then
                         RaiseEvent HostIsReacheableChanged(False)
                     End If
+                    ' A reply other than Success (a timeout) asks to dial, as a failed Send does.
+                    ToggleConnection()
                 End If
 
                 ' Remembered so that HostIsReacheableChanged fires only on a change.
@@ -113,6 +118,7 @@ Public Class clsStayConnected
                 End If
             End If
         Catch ex As Exception
+            AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
         End Try
 
     End Sub
@@ -145,6 +151,7 @@ Public Class clsStayConnected
                         ' Each hang-up finishes before the next starts; a failing entry is skipped
                         ' and the others are still tried.
                         p.WaitForExit()
+                        p.Dispose()
                         RaiseEvent RASStateChanged(enuRRASState.NotConnected)
                         RRASState = enuRRASState.NotConnected
                     Catch ex As Exception

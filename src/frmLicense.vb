@@ -141,6 +141,7 @@ Public Class frmLicense
                 ' the next print job.
                 Position = 0
             End If
+            printFont.Dispose()
         Catch ex As Exception
             ' An error before HasMorePages is set leaves it False, which ends the job.
             AppendToErrorLog(ex.Message + Environment.NewLine + ex.StackTrace)

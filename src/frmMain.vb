@@ -406,10 +406,10 @@ Public Class frmMain
           Me.Invoke(New StatusBarInfoDelegate(AddressOf StatusBarInfo), "Welcome to " & Application.ProductName)
           cmdStart.Enabled = True
         End If
-        If threadConnect.IsAlive Then
+        If threadConnect IsNot Nothing AndAlso threadConnect.IsAlive Then
           threadConnect.Abort()
         End If
-        If threadSend.IsAlive Then
+        If threadSend IsNot Nothing AndAlso threadSend.IsAlive Then
           threadSend.Abort()
         End If
         If modVariables.SaveToFTP Then
@@ -496,7 +496,7 @@ Public Class frmMain
         blnInSub = True
         If modVariables.SaveToFTP Then
           xftp.RepresentationType = RepresentationType.Binary
-          xftp.PassiveTransfer = False
+          xftp.PassiveTransfer = modVariables.FTPPassiveMode
           MyName = "Connecting to " & modVariables.FTPServerAddress
           Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {MyName})
           xftp.Connect(modVariables.FTPServerAddress, modVariables.FTPServerPort)
@@ -1077,7 +1077,7 @@ Public Class frmMain
         Catch ex As Exception
         End Try
       Else
-        If threadSend.IsAlive Then
+        If threadSend IsNot Nothing AndAlso threadSend.IsAlive Then
           threadSend.Abort()
         End If
       End If
@@ -1127,14 +1127,14 @@ Public Class frmMain
         End If
 
       Catch ex As Exception
+        If img IsNot Nothing Then img.Dispose()
         Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {ex.Message})
       End Try
 
     Catch ex As Exception
       Try
-
-      Catch ex2 As Exception
         Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {"A problem has occured with CAPTURE: " & ex.Message})
+      Catch ex2 As Exception
         AppendToErrorLog(ex2.Message & Environment.NewLine & ex2.StackTrace)
       End Try
 
@@ -1144,8 +1144,8 @@ Public Class frmMain
 
   ''' <summary>
   ''' Inside this class, this method takes precedence over the module function of the same name.
-  ''' While dialup is connected it hangs up every RAS entry and calls itself again, returning only
-  ''' once publicRasConnected reads False.
+  ''' While dialup is connected it hangs up every RAS entry and reads the connection state again;
+  ''' once publicRasConnected reads False it calls itself again to read the LAN route.
   ''' </summary>
   Private Sub GetDefaultGateway()
     Dim c As clsRoutePrint
@@ -1177,11 +1177,13 @@ Public Class frmMain
             Dim p As Process = Process.Start(psi) 'Start the process
             ' Entries are hung up one after another, each waiting for rasphone to exit.
             p.WaitForExit()
+            p.Dispose()
           Catch ex As Exception
             AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
           End Try
         Next
-        GetDefaultGateway()
+        publicRasConnected = New clsDialup().RasConnected()
+        If Not publicRasConnected Then GetDefaultGateway()
       End If
       c = Nothing
     Catch ex As Exception

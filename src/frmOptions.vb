@@ -18,7 +18,8 @@ Public Class frmOptions
 
     Private Sub frmOptions_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim Reg As RegistryKey = Nothing
-        Dim ListDialup As ListBox = Nothing
+        ' Stays an empty list when GetListDialup fails.
+        Dim ListDialup As New ListBox
 
         Try
             ' Cancel and OK call Connect only while UserQuit is False, so from here they skip it
@@ -89,7 +90,7 @@ Public Class frmOptions
             ' If the stored name is not in the list, FindStringExact returns -1 and nothing is
             ' selected.
             If ListDialup.Items.Count > 0 Then
-                cboDialup.SelectedIndex = cboDialup.FindStringExact(Reg.GetValue("Dialup").ToString())
+                cboDialup.SelectedIndex = cboDialup.FindStringExact(Reg.GetValue("Dialup", "Not Set").ToString())
             Else
                 ' With no entries, "Not Set" is written back so the key always has a Dialup value.
                 Reg.SetValue("Dialup", "Not Set")

@@ -53,8 +53,8 @@ Partial Public Module modCapture
   ''' which widens to Integer; for example WM_CAP_DRIVER_CONNECT = 1024 + 10 = 1034.
   ''' </summary>
   Public Const WM_CAP As Integer = &H400S
-  Public Const WM_CAP_CONNECT As Integer = WM_CAP + 22
-  Public Const WM_CAP_DISCONNECT As Integer = WM_CAP + 23
+  Public Const WM_CAP_CONNECT As Integer = WM_CAP + 10
+  Public Const WM_CAP_DISCONNECT As Integer = WM_CAP + 11
   Public Const WM_CAP_FILE_SET_CAPTURE_FILEA As Integer = WM_CAP + 20
   Public Const WM_CAP_FILE_SAVEDIBA As Integer = WM_CAP + 25
   Public Const WM_CAP_FILE_OPENA As Integer = WM_CAP + 39
@@ -306,8 +306,8 @@ Partial Public Module modCapture
 #End Region
 
   ''' <summary>
-  ''' This handle is separate from hHwnd. Only setCallbackOnError uses it, and it stays IntPtr.Zero
-  ''' until something assigns it.
+  ''' This handle is separate from hHwnd. Nothing uses it, and it stays IntPtr.Zero until
+  ''' something assigns it.
   ''' </summary>
   Public hCapHWnd As IntPtr = IntPtr.Zero
   Private lCapParent As Integer = 0
@@ -387,8 +387,9 @@ Partial Public Module modCapture
 
 
   ''' <summary>
-  ''' Registers fpProc as the error callback on hCapHWnd, not hHwnd. The result is kept in BaseTmp
-  ''' as well as being returned. Only one error callback per window can be registered at a time.
+  ''' Registers fpProc, the callback's address, as the error callback of the capture window hHwnd.
+  ''' The result is kept in BaseTmp as well as being returned. Only one error callback per window
+  ''' can be registered at a time.
   ''' </summary>
   Function setCallbackOnError(ByVal fpProc As Object) As Boolean
 
@@ -396,7 +397,9 @@ Partial Public Module modCapture
     ' errors through this callback.
     ' Setting fpProc to 0 disables the error callback. Only one callback
     ' per window Is possible at a time.
-    BaseTmp = capSetCallBackOnError(hCapHWnd, fpProc)
+    ' capSetCallbackOnError is a macro of the capture header, not a DLL export: it sends
+    ' WM_CAP_SET_CALLBACK_ERROR to the capture window.
+    BaseTmp = SendMessage(New IntPtr(hHwnd), WM_CAP_SET_CALLBACK_ERROR, 0, CInt(fpProc))
 
     Return BaseTmp
 

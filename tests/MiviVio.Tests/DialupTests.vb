@@ -57,12 +57,19 @@ Public Class DialupTests
 
     Private Shared Sub DialBody()
         Dim f As frmMain = RunningProgram.Main
+        Dim routes As String = Path.Combine(RunningProgram.SystemRoot, "system32", "routes.added")
+        File.Delete(routes)
+        ' The server was last resolved to 127.0.0.1; its new name does not resolve.
+        RunningProgram.Options(Sub(d) d.txtServer.Text = "127.0.0.1")
         StartWith("unreachable.invalid", "My ISP")
         Try
             RunningProgram.WaitFor(Function() File.Exists(Connected) AndAlso Light(f.lblDialup) = "on", 30)
             Assert.Equal("My ISP", File.ReadAllText(Connected))
             RunningProgram.UI(Sub() f.ToolStripButton1.PerformClick())
             Assert.Equal("off", Light(f.lblDialup))
+            ' Dialled, the host route is added and removed again, although the ping by name throws.
+            RunningProgram.WaitFor(Function() File.Exists(routes), 15)
+            RunningProgram.WaitFor(Function() Not File.ReadAllText(routes).Contains("127.0.0.1 "), 10)
         Finally
             StopCapture()
         End Try
@@ -71,11 +78,43 @@ Public Class DialupTests
         Try
             RunningProgram.WaitFor(Function() Not File.Exists(Connected), 30)
             RunningProgram.WaitFor(Function() Light(f.lblDialup) = "off", 10)
-            Dim routes As String = Path.Combine(RunningProgram.SystemRoot, "system32", "routes.added")
             RunningProgram.WaitFor(Function() Not File.ReadAllText(routes).Contains("127.0.0.1 "), 10)
         Finally
             StopCapture()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AServerThatDoesNotAnswerThePingDialsTheEntry()
+        program.Run(AddressOf SilentBody)
+    End Sub
+
+    Private Shared Sub SilentBody()
+        File.Delete(Connected)
+        ' A documentation address that nothing answers: the ping times out instead of throwing.
+        StartWith("198.51.100.1", "My ISP")
+        Try
+            RunningProgram.WaitFor(Function() File.Exists(Connected), 30)
+        Finally
+            StopCapture()
+            File.Delete(Connected)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyPhoneBookHasNoEntries()
+        Dim book As String = Path.Combine(RunningProgram.SystemRoot, "system32", "ras", "rasphone.pbk")
+        Dim entries As String = File.ReadAllText(book)
+        File.WriteAllText(book, "")
+        Try
+            program.Run(AddressOf EmptyPhoneBookBody)
+        Finally
+            File.WriteAllText(book, entries)
+        End Try
+    End Sub
+
+    Private Shared Sub EmptyPhoneBookBody()
+        Assert.Empty(ModRasEntry.GetRasEntries())
     End Sub
 
     <Fact>

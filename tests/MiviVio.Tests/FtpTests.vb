@@ -11,8 +11,8 @@ Public Class FtpTests
         program = p
     End Sub
 
-    ''' <summary>Options for this machine's server: port, anonymous, password, FTP folder, local folder.</summary>
-    Private Shared Sub Settings(ByVal port As Integer, ByVal isAnonymous As Boolean, ByVal password As String, ByVal folder As String, Optional ByVal localFolder As String = Nothing)
+    ''' <summary>Options for this machine's server: port, anonymous, password, FTP folder, local folder, passive transfers.</summary>
+    Private Shared Sub Settings(ByVal port As Integer, ByVal isAnonymous As Boolean, ByVal password As String, ByVal folder As String, Optional ByVal localFolder As String = Nothing, Optional ByVal passive As Boolean = False)
         RunningProgram.Options(Sub(d)
                                    d.txtServer.Text = "127.0.0.1"
                                    d.txtFTPPort.Text = CStr(port)
@@ -25,6 +25,7 @@ Public Class FtpTests
                                    d.ChkSaveToFTP.Checked = True
                                    d.chkSaveLocally.Checked = False
                                    d.cboFTPInterval.Text = "0 sec"
+                                   If passive Then d.Option2.Checked = True Else d.Option1.Checked = True
                                End Sub)
     End Sub
 
@@ -62,17 +63,18 @@ Public Class FtpTests
     End Sub
 
     <Fact>
-    Public Sub AnonymousLoginSendsIntoTheFtpFolder()
+    Public Sub AnonymousLoginSendsIntoTheFtpFolderInPassiveMode()
         Directory.CreateDirectory(Path.Combine(anonymous.Folder, "pics", "cam"))
         program.Run(AddressOf AnonymousBody, New Object() {anonymous.Port, Path.Combine(anonymous.Folder, "pics", "cam")})
     End Sub
 
     Private Shared Sub AnonymousBody()
         Dim folder As String = RunningProgram.Arg(1)
-        Settings(RunningProgram.Arg(0), True, "", "pics\cam")
+        Settings(RunningProgram.Arg(0), True, "", "pics\cam", passive:=True)
         RunningProgram.UI(Sub() RunningProgram.Main.cmdStart.PerformClick())
         RunningProgram.WaitFor(Function() LocalFtpServer.PicturesIn(folder).Length >= 1, 60)
         StopAndCheckDisconnected()
+        Assert.Contains("passive mode", RunningProgram.CommunicationsLog())
     End Sub
 
     <Fact>

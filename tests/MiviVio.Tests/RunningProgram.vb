@@ -144,6 +144,8 @@ Public Class RunningProgram
     ''' <summary>Opens Options > General Options..., lets the test fill it in, then presses OK or Cancel.</summary>
     Public Shared Sub Options(ByVal fill As Action(Of frmOptions), Optional ByVal ok As Boolean = True)
         Dim dlg As frmOptions = OpenDialog(Of frmOptions)(Main.mnuFTP)
+        ' Mono shows the dialog before its Load has filled the dial-up list ("Not Set" at least).
+        WaitFor(Function() dlg.cboDialup.Items.Count > 0, 30)
         dlg.Invoke(Sub()
                        Try
                            fill(dlg)
