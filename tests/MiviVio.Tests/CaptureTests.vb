@@ -57,11 +57,12 @@ Public Class CaptureTests
     <Fact>
     Public Sub GetRouteTakesTheDefaultRouteWithTheLowestMetric()
         Dim script As String = Path.Combine(RunningProgram.Root, "routeprint.sh")
-        File.WriteAllText(script, "#!/bin/bash" & vbLf & "printf '%s\r\n' 'Active Routes:' " &
+        ' Written aside and renamed, as the cmd.exe stand-in does: GetRoute reads the file once it exists.
+        File.WriteAllText(script, "#!/bin/bash" & vbLf & "f=${5//\\//}" & vbLf & "printf '%s\r\n' 'Active Routes:' " &
             "'          0.0.0.0          0.0.0.0         10.1.1.1        10.1.1.5     30' " &
             "'         10.2.2.0    255.255.255.0          0.0.0.0        10.2.2.5      1' " &
             "'          0.0.0.0          0.0.0.0         10.2.2.1        10.2.2.5     20' " &
-            "'          0.0.0.0          0.0.0.0         10.3.3.1        10.3.3.5     25' > ""${5//\\//}""" & vbLf)
+            "'          0.0.0.0          0.0.0.0         10.3.3.1        10.3.3.5     25' > ""$f.part"" && mv ""$f.part"" ""$f""" & vbLf)
         Process.Start("chmod", "+x " & script).WaitForExit()
         Dim comspec As String = Environment.GetEnvironmentVariable("COMSPEC")
         Environment.SetEnvironmentVariable("COMSPEC", script)
