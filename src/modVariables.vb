@@ -39,11 +39,9 @@ Module modVariables
 
             s = regSubKey.GetValue("SaveToFTP")
             SaveToFTP = (s <> "0")
-            Dim h As String
-            h = CType(regSubKey.GetValue("FTPServer"), String)
-            FTPServerAddress = h
+            FTPServerAddress = CType(regSubKey.GetValue("FTPServer"), String)
 
-            FTPAnonymous = IIf(regSubKey.GetValue("Anonymous") = 1, True, False)
+            FTPAnonymous = (regSubKey.GetValue("Anonymous") = 1)
             If FTPAnonymous Then
                 FTPUsername = "anonymous"
                 FTPPassword = "guest"
@@ -66,18 +64,16 @@ Module modVariables
             End Try
             ' Backslashes become slashes and a leading "/" is ensured: "pics\cam" becomes "/pics/cam",
             ' and "" becomes "/".
-            FTPFolder = AddLeadingBackSlashN(CType(regSubKey.GetValue("FTPDir"), String).Replace("\", "/"))
+            FTPFolder = AddLeadingSlash(CType(regSubKey.GetValue("FTPDir"), String).Replace("\", "/"))
             ' Seconds become milliseconds plus 10, e.g. a stored "5" gives 5010.
             FTPInterval = CInt(Val(regSubKey.GetValue("FTPInterval")) * 1000 + 10)
             FTPPassiveMode = CBool(regSubKey.GetValue("FTPPassiveMode"))
             SaveLocally = CBool(regSubKey.GetValue("SaveLocally"))
-            FTPAutoStart = IIf(regSubKey.GetValue("AutoStart") = 1, True, False)
+            FTPAutoStart = (regSubKey.GetValue("AutoStart") = 1)
             LocalDir = CType(regSubKey.GetValue("LocalDir"), String)
             FTPDialup = CType(regSubKey.GetValue("Dialup"), String)
             Dim exist As Boolean
             Try
-                Dim collDialUp As New ArrayList
-                Dim lstForList1 As New ListBox
                 Dim rasList As ModRasEntry.RASENTRYNAME() = ModRasEntry.GetRasEntries
                 Dim itemIndex As Integer
                 ' An empty entry list runs no iterations, so the stored name is reset to "Not
@@ -117,12 +113,12 @@ Module modVariables
 #End Region
 
 
-    Public Function AddLeadingBackSlashN(ByVal s As String) As String
+    Public Function AddLeadingSlash(ByVal s As String) As String
 
         If s = "" OrElse s.Chars(0) <> "/" Then
             Return "/" & s
         Else
-            Return (s)
+            Return s
         End If
     End Function
 
