@@ -81,7 +81,7 @@ Public Class frmOptions
             optNormal.Checked = (Reg.GetValue("Anonymous") <> "1")
             optAnonymous.Checked = (Reg.GetValue("Anonymous") = "1")
             cboDialup.Items.Clear()
-            Dim dial As Boolean = GetListDialup(ListDialup)
+            GetListDialup(ListDialup)
             ' "Not Set" is always index 0 and the dial-up entries follow it.
             cboDialup.Items.Add("Not Set")
             For i As Integer = 0 To ListDialup.Items.Count - 1
@@ -111,7 +111,6 @@ Public Class frmOptions
     Private Function GetListDialup(ByRef ListDialup As ListBox) As Boolean
         Try
             Dim ret As Boolean = False
-            Dim arrList As New ArrayList
             Dim Local As New ListBox
             Dim ras() As ModRasEntry.RASENTRYNAME = ModRasEntry.GetRasEntries
             For i As Integer = 0 To UBound(ras)
@@ -153,17 +152,16 @@ Public Class frmOptions
                 Case "2 min"
                     FTPInterval = 120
             End Select
-            Reg.SetValue("SaveToFTP", Math.Round(Math.Abs(Val(ChkSaveToFTP.Checked)), 1))
+            Reg.SetValue("SaveToFTP", IIf(ChkSaveToFTP.Checked, "1", "0"))
             SaveToFTP = ChkSaveToFTP.Checked
-            Reg.SetValue("FTPInterval", CStr(FTPInterval).Trim)
+            Reg.SetValue("FTPInterval", CStr(FTPInterval))
             ' "0" means active and "1" means passive, as read in frmOptions_Load.
             Reg.SetValue("FTPPassiveMode", IIf(Option1.Checked, "0", "1"))
-            ' Checked = 0 is True when the box is unchecked, so unchecked stores "0".
-            Reg.SetValue("SaveLocally", IIf(chkSaveLocally.Checked = 0, "0", "1"))
-            Reg.SetValue("AutoStart", IIf(chkAutoStart.Checked = 0, "0", "1"))
+            Reg.SetValue("SaveLocally", IIf(chkSaveLocally.Checked, "1", "0"))
+            Reg.SetValue("AutoStart", IIf(chkAutoStart.Checked, "1", "0"))
             Reg.SetValue("Anonymous", IIf(optAnonymous.Checked, "1", "0"))
             Reg.SetValue("Dialup", cboDialup.Text)
-            Reg.SetValue("StartAtLogon", IIf(Chk_StartAtLogon.Checked = 0, "0", "1"))
+            Reg.SetValue("StartAtLogon", IIf(Chk_StartAtLogon.Checked, "1", "0"))
             Reg.Close()
             If Chk_StartAtLogon.Checked Then
                 Reg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
