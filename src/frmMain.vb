@@ -283,14 +283,7 @@ Public Class frmMain
   End Sub
 
   Private Sub frmMain_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-    Dim c As Boolean
-    Dim dNow As Date
-
     Try
-      c = False
-      dNow = Now()
-
-
       StayCon = Nothing
     Catch ex As Exception
       AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
@@ -382,9 +375,9 @@ Public Class frmMain
       If xftp.State = FtpClientState.Idle Then
         cmdStart.Enabled = True
       End If
-      cmdStop.Enabled = (False)
-      modVariables.AppTransfertIsStarted = (False)
-      StayCon.FTPCanSend = (False)
+      cmdStop.Enabled = False
+      modVariables.AppTransfertIsStarted = False
+      StayCon.FTPCanSend = False
       'LOADS MENU
       'a check to see if threads are up could be made here.
       mnuFTP.Enabled = True
@@ -472,9 +465,6 @@ Public Class frmMain
   End Sub
 
   Private Sub HScrollBar1_Scroll_1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HScrollBar1.Scroll
-    If e.NewValue = 0 Then
-      e.NewValue = 0
-    End If
     frmCamera.Opacity = HScrollBar1.Value / 100
   End Sub
 
@@ -489,7 +479,7 @@ Public Class frmMain
   ''' </summary>
   Private Sub SubThreadConnectTarget()
     Dim blnInSub As Boolean
-    Dim MyName As String
+    Dim sMessage As String
 
     If Not blnInSub Then
       Try
@@ -497,28 +487,28 @@ Public Class frmMain
         If modVariables.SaveToFTP Then
           xftp.RepresentationType = RepresentationType.Binary
           xftp.PassiveTransfer = modVariables.FTPPassiveMode
-          MyName = "Connecting to " & modVariables.FTPServerAddress
-          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {MyName})
+          sMessage = "Connecting to " & modVariables.FTPServerAddress
+          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {sMessage})
           xftp.Connect(modVariables.FTPServerAddress, modVariables.FTPServerPort)
 
-          MyName = "Connected"
-          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {MyName})
-          MyName = "Sending Logging to " & modVariables.FTPServerAddress
-          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {MyName})
+          sMessage = "Connected"
+          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {sMessage})
+          sMessage = "Sending Logging to " & modVariables.FTPServerAddress
+          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {sMessage})
           xftp.Login(modVariables.FTPUsername, modVariables.FTPPassword)
 
-          MyName = "Logged"
-          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {MyName})
+          sMessage = "Logged"
+          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {sMessage})
 
-          MyName = "Changing Folder to " & modVariables.FTPFolder
-          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {MyName})
+          sMessage = "Changing Folder to " & modVariables.FTPFolder
+          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {sMessage})
 
           ' A 250 reply to this folder change makes xftp_ReplyReceived set FTPCanSend.
           ' TimerProcess then starts TimerSend.
           xftp.ChangeCurrentFolder(modVariables.FTPFolder)
 
-          MyName = "Folder changed to " & modVariables.FTPFolder
-          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {MyName})
+          sMessage = "Folder changed to " & modVariables.FTPFolder
+          Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {sMessage})
         End If
       Catch ex As System.Threading.ThreadAbortException
         Try
@@ -640,11 +630,11 @@ Public Class frmMain
       Me.Invoke(New StatusBarInfoDelegate(AddressOf StatusBarInfo), New Object() {xftp.State.ToString})
       Select Case xftp.State
         Case FtpClientState.Ready
-          cmdStart.Enabled = (False)
+          cmdStart.Enabled = False
         Case FtpClientState.Logging
-          cmdStart.Enabled = (False)
+          cmdStart.Enabled = False
         Case FtpClientState.Transfering
-          cmdStart.Enabled = (False)
+          cmdStart.Enabled = False
         Case FtpClientState.Idle
           Me.Invoke(New StatusBarInfoDelegate(AddressOf StatusBarInfo), "Welcome to " & Application.ProductName)
       End Select
@@ -780,8 +770,7 @@ Public Class frmMain
   End Sub
 
   Private Sub mnuSourceDLG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSourceDLG.Click
-    Dim RetVal As Boolean
-    RetVal = capDlgVideoSource(hHwnd)
+    capDlgVideoSource(hHwnd)
   End Sub
 
   Private Sub mnuFormatDLG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFormatDLG.Click
@@ -789,8 +778,7 @@ Public Class frmMain
     Dim lpStatus As CAPSTATUS
 
     Try
-      Dim RetVal As Boolean
-      RetVal = capDlgVideoFormat(hHwnd)
+      capDlgVideoFormat(hHwnd)
 
       ' After a format change the driver is reconnected and the preview form is resized to the new
       ' frame, with the same extra 10 pixels of height as in Load.
@@ -815,8 +803,7 @@ Public Class frmMain
   Private Sub mnuDisplayDLG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDisplayDLG.Click
     Try
       ' requires a picture box on the form
-      Dim RetVal As Boolean
-      RetVal = capDlgVideoDisplay(hHwnd)
+      capDlgVideoDisplay(hHwnd)
 
     Catch ex As Exception
       AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
@@ -972,11 +959,11 @@ Public Class frmMain
 #Region "Stayconnected Events"
   Private Sub StayCon_BeginDial() Handles StayCon.BeginDial
     Try
-      Dim a As New clsDialup
+      Dim oDialup As New clsDialup
       ' FTPDialup is the dialup entry name stored in the registry, with "Not Set" as the stored
       ' default.
-      a.Dial(StayCon.MyHandle, FTPDialup)
-      a = Nothing
+      oDialup.Dial(StayCon.MyHandle, FTPDialup)
+      oDialup = Nothing
     Catch ex As Exception
       AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
     End Try
@@ -1031,7 +1018,7 @@ Public Class frmMain
       If modVariables.SaveToFTP Then
         StayCon.StartThread()
       End If
-      cmdStart.Enabled = (False)
+      cmdStart.Enabled = False
 
       TimerConnectTarget.Interval = 1
       TimerConnectTarget.Start()
@@ -1096,8 +1083,7 @@ Public Class frmMain
   ''' </summary>
   Private Sub TakePicture()
 
-    Dim a As Boolean
-    Dim b As String
+    Dim bSaved As Boolean
     Dim img As Bitmap
 
     Try
@@ -1106,21 +1092,20 @@ Public Class frmMain
       End If
 
 
-      b = "Processing images..."
-      Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {b})
+      Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {"Processing images..."})
 
       ' With LocalDir "c:\MiviVioPictures" this gives
       ' "c:\MiviVioPictures\picYYYY-MM-DD_HHhMMmSSs", without an extension.
       TimeStamp = Path.Combine(LocalDir, "pic" & Now.Year & "-" & AddLeadingZero(CStr(Now.Month), 2) & "-" & AddLeadingZero(CStr(Now.Day), 2) & "_" & AddLeadingZero(CStr(Now.Hour), 2) & "h" & AddLeadingZero(CStr(Now.Minute), 2) & "m" & AddLeadingZero(CStr(Now.Second), 2) & "s")
       ' Take Snapshot 
-      a = capFileSaveDIB(hHwnd, TimeStamp & ".bmp")
+      bSaved = capFileSaveDIB(hHwnd, TimeStamp & ".bmp")
 
       Try
         img = CType(Image.FromFile(TimeStamp & ".bmp"), Bitmap)
         img.Save(TimeStamp & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
         img.Dispose()
         img = Nothing
-        If a Then
+        If bSaved Then
           Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {"Picture captured"})
         Else
           Me.Invoke(New UpdateProgressDelegate(AddressOf UpdateProgress), New Object() {"Not ready, skipping this frame..."})
