@@ -47,9 +47,9 @@ Public Class clsRoutePrint
                 ' the next line strips.
                 Dim sArray() As String = sReturn.Split(vbNewLine)
                 For i As Integer = 0 To UBound(sArray)
-                    sArray(i) = sArray(i).Replace(ControlChars.Lf, "").Replace(ControlChars.Tab, "").Replace(vbCrLf, "").Trim(" ").ToString
-                    If sArray(i).ToString.StartsWith("0.0.0.0") = True Then
-                        line &= sArray(i).ToString & vbCrLf.Replace(vbCrLf, "")
+                    sArray(i) = sArray(i).Replace(ControlChars.Lf, "").Replace(ControlChars.Tab, "").Replace(vbCrLf, "").Trim(" ")
+                    If sArray(i).StartsWith("0.0.0.0") = True Then
+                        line &= sArray(i)
                         ' The text after the last space is converted to Integer implicitly.
                         iMetric = line.Substring(line.LastIndexOf(" "), line.Length - line.LastIndexOf(" "))
                         ' The lowest metric wins, and on a tie the first line is kept.
@@ -102,7 +102,6 @@ Public Class clsRoutePrint
         '***** end add route ***************************************
 
         Dim sReturn As String = Nothing
-        Dim line As String = Nothing
 
         '***** start check route *******************************
         Dim sPath As String = Application.StartupPath & "\routePrint.txt"
@@ -126,11 +125,11 @@ Public Class clsRoutePrint
                 ret = False
                 Dim sArray() As String = sReturn.Split(vbNewLine)
                 For i As Integer = 0 To UBound(sArray)
-                    sArray(i) = sArray(i).Replace(ControlChars.Lf, "").Replace(ControlChars.Tab, "").Replace(vbCrLf, "").Trim(" ").ToString
+                    sArray(i) = sArray(i).Replace(ControlChars.Lf, "").Replace(ControlChars.Tab, "").Replace(vbCrLf, "").Trim(" ")
                     ' This is a plain substring match on the whole line, not by column. All three
                     ' fields must be non-Nothing, because Contains throws on Nothing and only
                     ' IOException is caught.
-                    If sArray(i).ToString.Contains(rRoute.IPDestination) And sArray(i).ToString.Contains(rRoute.IPInterface) And sArray(i).ToString.Contains(rRoute.IPGateway) Then
+                    If sArray(i).Contains(rRoute.IPDestination) And sArray(i).Contains(rRoute.IPInterface) And sArray(i).Contains(rRoute.IPGateway) Then
                         ret = True
                     End If
                 Next
@@ -166,7 +165,6 @@ Public Class clsRoutePrint
         p0.Dispose()
 
         Dim sReturn As String = Nothing
-        Dim line As String = Nothing
 
         '***** start check route *******************************
         Dim sPath As String = Application.StartupPath & "\routePrint.txt"
@@ -190,8 +188,8 @@ Public Class clsRoutePrint
                 ret = True
                 Dim sArray() As String = sReturn.Split(vbNewLine)
                 For i As Integer = 0 To UBound(sArray)
-                    sArray(i) = sArray(i).Replace(ControlChars.Lf, "").Replace(ControlChars.Tab, "").Replace(vbCrLf, "").Trim(" ").ToString
-                    If sArray(i).ToString.Contains(rRoute.IPDestination) And sArray(i).ToString.Contains(rRoute.IPInterface) And sArray(i).ToString.Contains(rRoute.IPGateway) Then
+                    sArray(i) = sArray(i).Replace(ControlChars.Lf, "").Replace(ControlChars.Tab, "").Replace(vbCrLf, "").Trim(" ")
+                    If sArray(i).Contains(rRoute.IPDestination) And sArray(i).Contains(rRoute.IPInterface) And sArray(i).Contains(rRoute.IPGateway) Then
                         ret = False
                     End If
                 Next

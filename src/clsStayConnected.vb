@@ -130,7 +130,7 @@ Public Class clsStayConnected
         Dim p As Process
 
         ' Does nothing while another toggle is running or after StopThread.
-        If ToggleInUse = True Or bStarted = False Then GoTo eef
+        If ToggleInUse = True Or bStarted = False Then GoTo ExitToggle
         ToggleInUse = True
 
         Try
@@ -144,7 +144,7 @@ Public Class clsStayConnected
                         oInfo = New ProcessStartInfo()
                         oInfo.FileName = Environment.SystemDirectory & "\rasphone.exe"
                         ' Quoting keeps entry names with spaces as one argument.
-                        oInfo.Arguments = "-h " & Chr(34) & EntryName(i).EntryName & Chr(34)
+                        oInfo.Arguments = "-h " & ControlChars.Quote & EntryName(i).EntryName & ControlChars.Quote
                         oInfo.WorkingDirectory = ""
                         oInfo.WindowStyle = ProcessWindowStyle.Hidden
                         p = Process.Start(oInfo)
@@ -182,7 +182,7 @@ Public Class clsStayConnected
 
         ' Reached even after an exception, because the Catch swallows it.
         ToggleInUse = False
-eef:
+ExitToggle:
 
     End Sub
 
