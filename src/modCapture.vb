@@ -266,7 +266,7 @@ Partial Public Module modCapture
     Dim nPos As Integer
 
     ' Trim the null characters from the input string
-    nPos = InStr(StrIn, Chr(0))
+    nPos = InStr(StrIn, ControlChars.NullChar)
     If nPos > 0 Then
       TrimNull = StrIn.Substring(0, nPos - 1)
     Else
@@ -316,9 +316,9 @@ Partial Public Module modCapture
 #Region "modCapture Variables"
 
   ''' <summary>
-  ''' A flag to the error callback.
+  ''' The result of the last setCallbackOnError.
   ''' </summary>
-  Public BaseTmp As Boolean = False
+  Public ErrorCallbackSet As Boolean = False
 
   ''' <summary>
   ''' The result of the last operation, true if it succeeded, false otherwise.
@@ -388,8 +388,8 @@ Partial Public Module modCapture
 
   ''' <summary>
   ''' Registers fpProc, the callback's address, as the error callback of the capture window hHwnd.
-  ''' The result is kept in BaseTmp as well as being returned. Only one error callback per window
-  ''' can be registered at a time.
+  ''' The result is kept in ErrorCallbackSet as well as being returned. Only one error callback per
+  ''' window can be registered at a time.
   ''' </summary>
   Function setCallbackOnError(ByVal fpProc As Object) As Boolean
 
@@ -399,9 +399,9 @@ Partial Public Module modCapture
     ' per window Is possible at a time.
     ' capSetCallbackOnError is a macro of the capture header, not a DLL export: it sends
     ' WM_CAP_SET_CALLBACK_ERROR to the capture window.
-    BaseTmp = SendMessage(New IntPtr(hHwnd), WM_CAP_SET_CALLBACK_ERROR, 0, CInt(fpProc))
+    ErrorCallbackSet = SendMessage(New IntPtr(hHwnd), WM_CAP_SET_CALLBACK_ERROR, 0, CInt(fpProc))
 
-    Return BaseTmp
+    Return ErrorCallbackSet
 
 
   End Function
@@ -559,10 +559,8 @@ Partial Public Module modCapture
     End Sub
     Private Function OpenPreviewWindow() As String                          'Load preview window, (True - Open preview window)
         Dim bStatus As Boolean
-        Dim iTop, iLeft, iHeight, iWidth As Integer
+        Dim iHeight, iWidth As Integer
         Try
-            iTop = MyPictureCamera.Height
-            iLeft = MyPictureCamera.Width
             iWidth = 640                                                    'Size of window
             iHeight = 480
             hHwnd = capCreateCaptureWindowA(iDevice, WS_VISIBLE Or WS_CHILD, 0, 0, iWidth, iHeight, MyPictureCamera.Handle.ToInt32, 0)                                                           'Open the capture window
@@ -749,14 +747,14 @@ Partial Public Module modCapture
     End Function
     Public Function capGetStatus(ByVal lwnd As Long, ByRef s As CAPSTATUS) As Boolean
         Try
-            Dim bReturn As Boolean = SendMessage(hHwnd, WM_CAP_GET_STATUS, Marshal.SizeOf(s), s) 'Recover the Capture Window capabilities
+            SendMessage(hHwnd, WM_CAP_GET_STATUS, Marshal.SizeOf(s), s) 'Recover the Capture Window capabilities
         Catch ex As Exception
             AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
         End Try
     End Function
     Public Function capGetDLG(ByVal lwnd As Long, ByRef s As CAPDRIVERCAPS) As Boolean
         Try
-            Dim bReturn As Boolean = SendMessage(hHwnd, WM_CAP_DRIVER_GET_CAPS, Marshal.SizeOf(s), s) 'Recover the Capture Window capabilities
+            SendMessage(hHwnd, WM_CAP_DRIVER_GET_CAPS, Marshal.SizeOf(s), s) 'Recover the Capture Window capabilities
         Catch ex As Exception
             AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
         End Try
