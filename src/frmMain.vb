@@ -445,9 +445,6 @@ Public Class frmMain
     Catch ex As Exception
       AppendToErrorLog(ex.Message & Environment.NewLine & ex.StackTrace)
     End Try
-
-    Exit Sub
-
   End Sub
 
   Private Sub ComboCamera_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboCamera.SelectedIndexChanged
@@ -1013,7 +1010,6 @@ Public Class frmMain
       cmdStop.Enabled = True
       'LOADS MENU
       'a check to see if threads are up could be made here.
-      mnuFTP.Enabled = False
       mnuFTP.Enabled = False
       If modVariables.SaveToFTP Then
         StayCon.StartThread()

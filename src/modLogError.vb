@@ -18,7 +18,6 @@ Friend Module modLogError
             fileHandle.WriteLine(sError)
             fileHandle.Close()
             fileHandle = Nothing
-            Exit Sub
         Catch ex As Exception
             MessageBox.Show("Error saving to log file")
         End Try
